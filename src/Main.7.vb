@@ -1,0 +1,4 @@
+Partial Public Class Main
+    Inherits System.Windows.Forms.Form
+
+End Class
