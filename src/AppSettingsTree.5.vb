@@ -10,7 +10,6 @@ Imports System.Windows.Forms.VisualStyles
 Partial Public Class AppSettingsTree
     Inherits System.Windows.Forms.Form
 
-    Private qbClassList As List(Of QBSDKHelper.Class)
 
 
     Private Sub CloseQBFile()

@@ -514,7 +514,8 @@ Partial Public Class Main
     ''' the end-of-range rule of yesterday.
     ''' </summary>
     Private Sub dtCutoffDate_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles dtCutoffDate.Validating
-        If dtCutoffDate.Value.Date >= Date.Now.Date Then
+        ' A hidden picker is not in use; checking it would cancel a Close from Main_Load.
+        If dtCutoffDate.Visible AndAlso dtCutoffDate.Value.Date >= Date.Now.Date Then
             MessageBox.Show("The Cutoff Date cannot be the current date or a future date.", "Invalid Cutoff Date", MessageBoxButtons.OK)
             e.Cancel = True
         End If

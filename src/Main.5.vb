@@ -78,6 +78,7 @@ Partial Public Class Main
 
                 ' A new connection is opened on every run, whether or not one was left open above.
                 qbconn = New QBConnection
+                connInfo.QbFileAndPath = entity.QBFullFileName
                 qbconn.Open(connInfo)
 
                 ' If the connection is not valid, only the label changes. No day is processed and
@@ -562,7 +563,7 @@ Partial Public Class Main
                                                         'determine account to be used based on unique id for product type. Product can have many account mappings but the unique id is the key to map to different mapped accounts.
                                                         'if a product type mapping is also given, case insensitive search
                                                         Dim tmpProductTxr = From p In entity.ProductXref
-                                                                            Where p.Value = podet.ProductType
+                                                                            Where p.MeadowValue = podet.ProductType
 
                                                         ' Exactly one mapping is required. With none or
                                                         ' several, the line gets no account and both flags

@@ -55,7 +55,7 @@ Partial Public Class Main
     ''' Set to False in Load. Nothing in this file sets it back to True.
     ''' </summary>
     Private checkedIn As Boolean
-    Private currentMeadowData As MeadowData
+    Private meadowData As MeadowData
 
     Private initializing As Boolean
     Private msg As String
@@ -400,7 +400,7 @@ Partial Public Class Main
         ' Reset per run so the completion message reports manual credits only from this run.
         manualCreditsProcessed = False
         ' Each run starts with a fresh MeadowData, so nothing carries over from a previous run.
-        currentMeadowData = New MeadowData
+        meadowData = New MeadowData
 
         ' entity must already be assigned, because its client key is read without a check. The API
         ' object is rebuilt on every run with the current sandbox flag.

@@ -704,6 +704,8 @@ Public Class MeadowData
                 objPO.ExciseTaxAmount = purchaseOrder.caExciseTotal / 100
                 objPO.ShipHandleAmount = purchaseOrder.shippingHandlingFee / 100
                 objPO.ExternalInvoice = purchaseOrder.externalInvoiceNumber
+                objPO.Alembic = purchaseOrder.locationId
+                If purchaseOrder.estimatedDeliveryDate IsNot Nothing Then objPO.EstDeliveryDate = purchaseOrder.estimatedDeliveryDate.Value.ToLocalTime.AddHours(AppMethodHelper.adjustLocalTime).Date
                 For Each lineItem In purchaseOrder.lineItems
                     detailItem = New PODetail
                     detailItem.POId = purchaseOrder.id
@@ -804,6 +806,8 @@ Public Class MeadowData
         Public Property ExciseTaxAmount As Decimal? = 0
         Public Property ShipHandleAmount As Decimal? = 0
         Public Property ExternalInvoice As String = ""
+        Public Property Alembic As String = ""
+        Public Property EstDeliveryDate As Date? = Nothing
         Public Property PODetail As List(Of PODetail) = New List(Of PODetail)
     End Class
 
