@@ -8,7 +8,7 @@ Namespace Global.AppClassHelper
     ''' Amount is only used while processing and is not part of the mapping.
     ''' </summary>
     Public Class MeadowXref
-        Public Property MeadowValue As String
+        Public Property MeadowValue As String = ""
         Public Property QBListID As String
         Public Property Amount As Decimal?
     End Class
@@ -19,9 +19,9 @@ Namespace Global.AppClassHelper
     ''' </summary>
     Public Class PaymentXref
         Public Property MeadowValue As String
-        Public Property Amount As Decimal?
-        Public Property FeeAmount As Decimal?
-        Public Property DebitRoundUpAmount As Decimal?
+        Public Property Amount As Decimal? = 0
+        Public Property FeeAmount As Decimal? = 0
+        Public Property DebitRoundUpAmount As Decimal? = 0
         Public Property QBCMPaymentItemListID As String
         Public Property QBCMPaymentOffsetListID As String
         Public Property QBDepositAccountListID As String
