@@ -1,0 +1,197 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports AppClassHelper
+Imports Newtonsoft.Json
+
+''' <summary>
+''' Issue 5: the Meadow client (MeadowAPIHelper.MeadowAPI) against the Meadow API stand-in, driven
+''' through MeadowData as SalesReceipts and Bills call it, and through the settings form's
+''' Test Meadow Connection button. Times are local times shifted by adjustLocalTime -2 hours.
+''' </summary>
+Public Class MeadowTests
+    Implements IDisposable
+
+    Private Const ClientKey As String = "test-key-1001"
+    Private ReadOnly server As MeadowServer.Server
+
+    Public Sub New()
+        Dim dataFile = Path.Combine(TestSupport.SetModuleState(), "meadow.json")
+        File.WriteAllText(dataFile, JsonConvert.SerializeObject(TestData()))
+        Dim probe As New TcpListener(IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port
+        probe.Stop()
+        server = MeadowServer.Server.Start(port, dataFile)
+        Global.Meadow2QBD.My.MySettings.Default.MeadowAPIURL = "http://127.0.0.1:" & port & "/"
+        AppMethodHelper.adjustLocalTime = -2
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        server.Stop()
+        AppMethodHelper.adjustLocalTime = 0
+    End Sub
+
+    <Fact>
+    Public Sub SalesAndReturnsGiveTheDaySummaries()
+        Dim md = RunSales(MappedEntity())
+
+        Assert.Empty(md.ValidationErrors)
+        Assert.Equal({"12-01 Edibles sales 15.00 disc 0.00 cogs 6.25",
+                      "12-01 Flower sales 50.00 disc 0.00 cogs 18.40",
+                      "12-01 Vapes sales 40.00 disc 4.00 cogs 16.00",
+                      "12-02 Flower sales 5.00 disc 3.00 cogs -9.20"},
+                     md.SalesSummaryList.OrderBy(Function(s) s.TxnDate).ThenBy(Function(s) s.ProductType).
+                        Select(Function(s) $"{s.TxnDate:MM-dd} {s.ProductType} sales {s.TxnSales:0.00} disc {s.TxnLineDiscount:0.00} cogs {s.TxnLineCOGS:0.00}"))
+        ' Dec 2 nets the return of one Flower from order 1 (Cash) against order 3, which has no payment.
+        Assert.Equal({"12-01 subtotal 105.00 paid 101.00 fees 0.50 | Cash 79.46, Debit 44.01 | TAX-EXCISE 15.15, TAX-SALES 7.32",
+                      "12-02 subtotal 5.00 paid -3.56 fees 0.00 | Cash -30.56, Missing Payment 33.01 | TAX-EXCISE 0.30, TAX-SALES 0.15"},
+                     md.PaymentSummaryList.OrderBy(Function(p) p.TxnDate).
+                        Select(Function(p) $"{p.TxnDate:MM-dd} subtotal {p.Subtotal:0.00} paid {p.AmtPaid:0.00} fees {p.PayTypeFees:0.00} | " &
+                                           String.Join(", ", p.PaymentList.Select(Function(x) $"{x.MeadowValue} {x.Amount:0.00}")) & " | " &
+                                           String.Join(", ", p.TaxList.Select(Function(x) $"{x.QBListID} {x.Amount:0.00}"))))
+    End Sub
+
+    <Fact>
+    Public Sub UnmappedCategoryPaymentAndTaxAreValidationErrors()
+        Dim entity = MappedEntity()
+        entity.ProductXref.RemoveAll(Function(x) x.MeadowValue = "Vapes")
+        entity.PaymentItemXref.RemoveAll(Function(x) x.MeadowValue = "Debit")
+        entity.TaxItemXref.RemoveAll(Function(x) x.QBListID = "TAX-SALES")
+
+        Dim md = RunSales(entity)
+
+        Assert.Equal({"Meadow Payment Type ""Debit"" is not mapped. Update Payments mapping in Settings and reprocess.",
+                      "Meadow Product Type ""Vapes"" is not mapped. Update Products mapping in Settings and reprocess.",
+                      "Meadow Tax Item ""Sales Tax-7.25-sales-False"" is not mapped. Update Taxes mapping in Settings and reprocess."},
+                     md.ValidationErrors.OrderBy(Function(x) x))
+    End Sub
+
+    <Fact>
+    Public Sub PurchaseOrdersForTheDayCarryLocationAndDelivery()
+        Dim entity = MappedEntity()
+        Dim md As New MeadowData
+        AppMethodHelper.MeadowAPI = New MeadowAPIHelper.MeadowAPI(entity.MeadowAPIClientKey, False)
+        md.PurchaseOrderData(entity, New Date(2026, 12, 2), New Date(2026, 12, 2))
+
+        ' PO 7001 is due 01:00 on Dec 3, which the 2-hour shift puts on Dec 2; PO 7002 is due on Dec 3.
+        Dim po = Assert.Single(md.POList)
+        Assert.Equal({"7001 MDW-1001 12-02 Green Valley Farms excise 40.50 ship 25.00 GVF-1182",
+                      "Flower 800.00 units 100 unit price 8.00", "Pre-Rolls 175.00 units 50 unit price 3.50"},
+                     {$"{po.POId} {po.Alembic} {po.EstDeliveryDate:MM-dd} {po.Vendor} excise {po.ExciseTaxAmount:0.00} ship {po.ShipHandleAmount:0.00} {po.ExternalInvoice}"}.
+                        Concat(po.PODetail.Select(Function(d) $"{d.ProductType} {d.SubtotalAmount:0.00} units {d.Units} unit price {d.UnitPrice:0.00}")))
+    End Sub
+
+    <Fact>
+    Public Sub WrongClientKeyIsShownAndTheRunGoesOnEmpty()
+        Dim entity = MappedEntity()
+        entity.MeadowAPIClientKey = "wrong-key"
+        Dim md As MeadowData = Nothing
+
+        Dim shown = TestSupport.CloseMessageBoxes(
+            Sub()
+                md = RunSales(entity)
+                md.PurchaseOrderData(entity, New Date(2026, 12, 2), New Date(2026, 12, 2))
+            End Sub)
+
+        Assert.Equal(3, shown.Count)
+        Assert.All(shown, Sub(text) Assert.Contains("refused the client key (401 Unauthorized)", text))
+        Assert.Empty(md.SalesSummaryList)
+        Assert.Empty(md.PaymentSummaryList)
+        Assert.Empty(md.POList)
+    End Sub
+
+    <Fact>
+    Public Sub TestMeadowConnectionNeedsTheKeyAndAKnownMeadowID()
+        Dim form As New AppSettingsTree With {.currentEntity = New MeadowEntity}
+        Dim test = Function(key As String, meadowId As String)
+                       form.txtAPIClientKey.Text = key
+                       form.txtMeadowID.Text = meadowId
+                       Return TestSupport.CloseMessageBoxes(
+                           Sub() GetType(AppSettingsTree).GetMethod("btnTestAPIConnection_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                                     Invoke(form, {form.btnTestAPIConnection, EventArgs.Empty})).Single
+                   End Function
+
+        Assert.StartsWith("Connection to Meadow was successful.", test(ClientKey, "MDW-1001"))
+        Assert.StartsWith("Connection to Meadow failed.", test(ClientKey, "MDW-9999"))
+        Assert.StartsWith("Connection to Meadow failed.", test("wrong-key", "MDW-1001"))
+        form.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' ReturnsData then SalesData for Dec 1-2, as SalesReceipts calls them (end date with a time of day).
+    ''' </summary>
+    Private Shared Function RunSales(entity As MeadowEntity) As MeadowData
+        Dim md As New MeadowData
+        AppMethodHelper.MeadowAPI = New MeadowAPIHelper.MeadowAPI(entity.MeadowAPIClientKey, False)
+        md.ReturnsData(entity, New Date(2026, 12, 1), New Date(2026, 12, 2, 15, 30, 0))
+        md.SalesData(entity, New Date(2026, 12, 1), New Date(2026, 12, 2, 15, 30, 0))
+        Return md
+    End Function
+
+    Private Shared Function MappedEntity() As MeadowEntity
+        Return New MeadowEntity With {
+            .EntityName = "Test Store", .MeadowID = "MDW-1001", .MeadowAPIClientKey = ClientKey, .ShowReturn = False,
+            .ProductXref = {"Flower", "Edibles", "Vapes", "Pre-Rolls"}.Select(Function(c) New ProductXref With {.MeadowValue = c}).ToList,
+            .PaymentItemXref = {"Cash", "Debit", "Missing Payment"}.Select(Function(c) New PaymentXref With {.MeadowValue = c}).ToList,
+            .TaxItemXref = New List(Of MeadowXref) From {
+                New MeadowXref With {.MeadowValue = "Excise Tax-15-excise-False", .QBListID = "TAX-EXCISE"},
+                New MeadowXref With {.MeadowValue = "Sales Tax-7.25-sales-False", .QBListID = "TAX-SALES"}}}
+    End Function
+
+    ''' <summary>
+    ''' A local time in Dec 2026 as the UTC text the API carries.
+    ''' </summary>
+    Private Shared Function At(day As Integer, hour As Integer, Optional minute As Integer = 0) As String
+        Return New Date(2026, 12, day, hour, minute, 0, DateTimeKind.Local).ToUniversalTime.ToString("yyyy-MM-ddTHH:mm:ssZ")
+    End Function
+
+    Private Shared Function Line(id As Integer, category As String, quantity As Integer, unitPrice As Integer, Optional lineDiscount As Integer = 0, Optional packageLineCost As String = Nothing, Optional unitCost As String = Nothing) As Object
+        Return New With {.id = id, .primaryCategory = New With {.name = category}, .quantity = quantity, .unitPrice = unitPrice,
+                         .finalPrice = quantity * unitPrice - lineDiscount, .discounts = {New With {.amountUsed = lineDiscount}},
+                         .packageLineCost = packageLineCost, .productMovingAverageCostPerUnit = unitCost}
+    End Function
+
+    Private Shared Function Taxes(excise As Integer, sales As Integer) As Object()
+        Return {New With {.description = "Excise Tax", .rate = 15, .type = "excise", .included = False, .amount = excise},
+                New With {.description = "Sales Tax", .rate = 7.25, .type = "sales", .included = False, .amount = sales}}
+    End Function
+
+    Private Shared Function Pay(name As String, amount As Integer, Optional fee As Integer = 0) As Object
+        Return New With {.name = name, .amount = amount, .finalAmount = amount + fee, .fee = fee, .feePercent = 0, .feeAmount = fee}
+    End Function
+
+    Private Shared Function Order(id As Integer, createdAt As String, totalPrice As Integer, netPrice As Integer, grandTotal As Integer, orderDiscount As Integer,
+                                  lines As Object(), taxes As Object(), payments As Object(), Optional fulfilled As Boolean = True) As Object
+        Return New With {.id = id, .createdAt = createdAt, .fulfilledAt = If(fulfilled, createdAt, Nothing), .isMedical = False,
+                         .totalPrice = totalPrice, .netPrice = netPrice, .customerGrandTotal = grandTotal,
+                         .discounts = {New With {.amountUsed = orderDiscount}}, .lineItems = lines, .taxes = taxes, .payments = payments}
+    End Function
+
+    Private Shared Function POLine(category As String, units As Integer, costPerUnit As Integer, excisePerUnit As Decimal) As Object
+        Return New With {.createdAt = At(1, 9), .product = New With {.primaryCategory = New With {.name = category}}, .subtotal = units * costPerUnit,
+                         .amount = units, .amountReceived = units, .costPerUnit = costPerUnit, .caExcisePerUnit = excisePerUnit, .caExciseTotal = CInt(units * excisePerUnit * 100)}
+    End Function
+
+    Private Shared Function TestData() As Object
+        Return New With {
+            .clientKey = ClientKey, .locations = {"MDW-1001"},
+            .orders = {
+                Order(1, At(1, 10), 6500, 6500, 7946, 0, {Line(11, "Flower", 2, 2500, packageLineCost:="18.40"), Line(12, "Edibles", 1, 1500, unitCost:="6.25")}, Taxes(975, 471), {Pay("Cash", 7946)}),
+                Order(2, At(1, 14), 4000, 3600, 4401, 400, {Line(21, "Vapes", 1, 4000, packageLineCost:="16.00")}, Taxes(540, 261), {Pay("Debit", 4401, 50)}),
+                Order(3, At(3, 1, 30), 3000, 2700, 3301, 0, {Line(31, "Flower", 1, 3000, 300, "9.20")}, Taxes(405, 196), {}),
+                Order(4, At(1, 1), 1000, 1000, 1000, 0, {Line(41, "Edibles", 1, 1000)}, {}, {Pay("Cash", 1000)}),
+                Order(5, At(2, 12), 1000, 1000, 1000, 0, {Line(51, "Edibles", 1, 1000)}, {}, {}, fulfilled:=False)},
+            .returns = {New With {.id = 9, .orderId = 1, .createdAt = At(2, 11), .refundType = "PAYMENT", .paymentTypeName = "Cash",
+                                  .refundInitial = -2500, .refundTotal = -3056, .creditsTotal = 0, .adjustmentAmount = 0, .loyaltyTotal = 0,
+                                  .lineItems = {New With {.orderLineItemId = 11, .quantity = 1}}, .taxes = Taxes(-375, -181)}},
+            .purchaseOrders = {
+                New With {.id = 7001, .locationId = "MDW-1001", .createdAt = At(1, 9), .estimatedDeliveryDate = At(3, 1),
+                          .vendor = New With {.name = "Green Valley Farms"}, .caExciseTotal = 4050, .shippingHandlingFee = 2500, .externalInvoiceNumber = "GVF-1182",
+                          .lineItems = {POLine("Flower", 60, 800, 0.3D), POLine("Pre-Rolls", 50, 350, 0.21D), POLine("Flower", 40, 800, 0.3D)}},
+                New With {.id = 7002, .locationId = "MDW-1001", .createdAt = At(1, 9), .estimatedDeliveryDate = At(3, 12),
+                          .vendor = New With {.name = "Sunset Edibles Co"}, .caExciseTotal = 1200, .shippingHandlingFee = 0, .externalInvoiceNumber = "SEC-0457",
+                          .lineItems = {POLine("Edibles", 40, 500, 0.3D)}}}}
+    End Function
+
+End Class
