@@ -119,7 +119,7 @@ Partial Public Class AppSettingsTree
     ' The "<None>" entry is added only when there is at least one vendor. With an empty list, the
     ' combo has no items.
     If qbVendorList.Count > 0 Then qbVendorList.Insert(0, blankVendor)
-    meadowVendorList = New List(Of MeadowXref)
+    meadowVendorList = currentEntity.VendorXref
     ' Columns are built only on the first call. Their indexes are then looked up by header name.
     If dgvVendorXref.Columns.Count = 0 Then
       dgvVendorXref.AutoGenerateColumns = False
@@ -137,6 +137,7 @@ Partial Public Class AppSettingsTree
     ' The caller's flag is saved and restored, so a call made during load does not clear it.
     Dim saveInit As Boolean = initializing
     initializing = True
+    dgvVendorXref.Rows.Clear()
     If meadowVendorList IsNot Nothing AndAlso meadowVendorList.Count > 0 Then
       For Each mWin As MeadowXref In meadowVendorList
         Dim newRowIdx As Integer = dgvVendorXref.Rows.Add()

@@ -151,6 +151,9 @@ Partial Public Class AppSettingsTree
                         End If
 
                         currentEntity = New MeadowEntity()
+                        ' The fields start as a new empty entity, the QB combo boxes with only their
+                        ' "<Not Selected>" entry.
+                        ResetEntity()
                     End If
 
                     ResetEntityListbox()
@@ -492,6 +495,9 @@ Partial Public Class AppSettingsTree
 
         If qbFileInfoList IsNot Nothing Then
             qbFileInfoList.Sort(Function(x, y) x.QBCompanyname.CompareTo(y.QBCompanyname))
+            ' The list raises no change events, so its binding position is brought back within the
+            ' list after an entry was removed.
+            CType(BindingContext(qbFileInfoList), CurrencyManager).Refresh()
         End If
 
 

@@ -60,11 +60,13 @@ Partial Public Class AppSettingsTree
         End If
     End Sub
 
-    Private Sub AppSettingsTree_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub AppSettingsTree_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         CloseQBFile()
     End Sub
 
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
+        ' Save is a save path like the QB file Save, so the folder and log retention are validated.
+        changemode = True
         SaveSettings()
     End Sub
 

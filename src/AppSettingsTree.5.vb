@@ -77,6 +77,7 @@ Partial Public Class AppSettingsTree
 
         qbBillAPAccountList = New List(Of QBSDKHelper.Account)
         qbBillExciseCOGSAccountList = New List(Of QBSDKHelper.Account)
+        qbBillShipHandleAccountList = New List(Of QBSDKHelper.Account)
 
         qbDropClearingAccountList = New List(Of QBSDKHelper.Account)
 
@@ -86,6 +87,120 @@ Partial Public Class AppSettingsTree
 
         qbCashDropAccountList = New List(Of QBSDKHelper.Account)
         qbInvAdjustAccountList = New List(Of QBSDKHelper.Account)
+        qbVendorList = New List(Of QBSDKHelper.Vendor)
+    End Sub
+
+    ''' <summary>
+    ''' Opens the current entity's QB file, fills the QB lists from it and binds the entity's combo
+    ''' boxes to them with the entity's stored IDs selected. Without a file, or when the file cannot be
+    ''' opened, the lists stay empty, each combo box holds only "&lt;Not Selected&gt;" and the map links
+    ''' stay disabled. The connection is left open as the active QB file.
+    ''' </summary>
+    Private Sub UpdateQBControls()
+        EmptyLists()
+        qbconn = New QBSDKHelper.QBConnection
+        lblQBFileStatus.ForeColor = Color.Red
+        lblQBFileStatus.Text = "Not Connected"
+        Try
+            If Not String.IsNullOrEmpty(currentEntity.QBFullFileName) Then
+                WaitCursor()
+                lblQBFileStatus.Text = "Connecting to " & Path.GetFileName(currentEntity.QBFullFileName)
+                lblQBFileStatus.Refresh()
+                connInfo.UseCurrentOpenQBFile = useCurrentOpenQBFile
+                connInfo.QbFileAndPath = currentEntity.QBFullFileName
+                qbconn.Open(connInfo)
+                If qbconn.isValidQBConnection(connInfo) Then
+                    ActiveQBFileAndPath = currentEntity.QBFullFileName
+                    lblQBFileStatus.ForeColor = Color.Green
+                    lblQBFileStatus.Text = Path.GetFileName(ActiveQBFileAndPath)
+
+                    qbCustomerList = GetCustomerList()
+                    qbClassList = GetClassList()
+                    qbSubtotalItemList = GetItemSubtotalList()
+                    qbDiscountItemList = GetItemDiscountList()
+                    qbItemOtherChargeList = GetItemOtherChargeList()
+                    qbAllAccountList = GetAccountList()
+                    qbVendorList = GetVendorList()
+                    ' The combo boxes below get copies of these lists, so they can share them.
+                    qbLoyaltyItemList = qbItemOtherChargeList
+                    qbFeesItemList = qbItemOtherChargeList
+                    qbCreditItemList = qbItemOtherChargeList
+                    qbAdjustmentItemList = qbItemOtherChargeList
+                    qbTotalSalesOffsetItemList = qbItemOtherChargeList
+                    qbReturnItemList = qbItemOtherChargeList
+                    qbBillExciseCOGSAccountList = qbAllAccountList
+                    qbBillShipHandleAccountList = qbAllAccountList
+                    qbDropClearingAccountList = qbAllAccountList
+                    qbBillAPAccountList = GetAccountList(Nothing, New List(Of QBSDKHelper.AccountType) From {QBSDKHelper.AccountType.AccountsPayable})
+                    ' The map forms add their own "<Not Selected>" entry to the Friend lists, so each
+                    ' of them is read on its own.
+                    qbNonInventoryItemList = GetItemNonInventoryList()
+                    qbInvAssetAccountList = GetAccountList(Nothing, New List(Of QBSDKHelper.AccountType) From {QBSDKHelper.AccountType.OtherCurrentAsset})
+                    qbCOGSAccountList = GetAccountList(Nothing, New List(Of QBSDKHelper.AccountType) From {QBSDKHelper.AccountType.CostOfGoodsSold})
+                    qbPaymentItemList = GetItemPaymentList()
+                    qbPaymentOffsetItemList = GetItemOtherChargeList()
+                    qbSalesTaxItemList = GetItemOtherChargeList()
+                End If
+            End If
+        Catch ex As Exception
+            lblQBFileStatus.Text = "Not Connected"
+            MessageBox.Show("Error reading the QuickBooks lists of " & currentEntity.QBFullFileName & ":" & vbLf & vbLf & ex.Message, "QuickBooks File Error", MessageBoxButtons.OK)
+        Finally
+            NormalCursor()
+        End Try
+
+        ' The flag is saved and restored, so binding does not write the selections back into the
+        ' entity.
+        Dim saveInit As Boolean = initializing
+        initializing = True
+        BindQBComboBox(cmbSalesRecCustomer, qbCustomerList, currentEntity.QBReceiptCustomerItemID)
+        BindQBComboBox(cmbQBClass, qbClassList, currentEntity.QBClassID)
+        BindQBComboBox(cmbSubtotalItem, qbSubtotalItemList, currentEntity.QBSubtotalItemID)
+        BindQBComboBox(cmbLoyaltyItem, qbLoyaltyItemList, currentEntity.QBLoyaltyItemID)
+        BindQBComboBox(cmbFeesItem, qbFeesItemList, currentEntity.QbFeesItemID)
+        BindQBComboBox(cmbCreditItem, qbCreditItemList, currentEntity.QbCreditItemID)
+        BindQBComboBox(cmbAdjustmentItem, qbAdjustmentItemList, currentEntity.QbAdjustmentItemID)
+        BindQBComboBox(cmbTotalSalesOffestItem, qbTotalSalesOffsetItemList, currentEntity.QBTotalSalesOffsetItemID)
+        BindQBComboBox(cmbDiscountItem, qbDiscountItemList, currentEntity.QBDiscountItemID)
+        BindQBComboBox(cmbReturnItem, qbReturnItemList, currentEntity.QBReturnItemID)
+        BindQBComboBox(cmbInvAssetAccount, qbInvAssetAccountList, currentEntity.QBInvAdjustInvAssetAccountID)
+        BindQBComboBox(cmbCOGSAccount, qbCOGSAccountList, currentEntity.QBInvAdjustCOGSAccountID)
+        ' The tabs of areas that are not processed are removed from the form, so their controls
+        ' cannot be bound.
+        If processingBills Then
+            BindQBComboBox(cmbBillAPAccount, qbBillAPAccountList, currentEntity.QBBillAPAccountID)
+            BindQBComboBox(cmbBillExciseCOGSAccount, qbBillExciseCOGSAccountList, currentEntity.QBBillExciseCOGSAccountID)
+            BindQBComboBox(cmbBillShipHandleAccount, qbBillShipHandleAccountList, currentEntity.QBBillShipHandleAccountID)
+            SetupVendorXrefGrid()
+        End If
+        If processingCashDrop Then
+            BindQBComboBox(cmbDropClearingAccount, qbDropClearingAccountList, currentEntity.QBDropClearingAccountID)
+        End If
+        initializing = saveInit
+
+        ' The map forms read the Friend lists, so they open only with a connected file.
+        lnkMapProducts.Enabled = qbconn.isValidQBConnection(connInfo)
+        lnkMapPayments.Enabled = lnkMapProducts.Enabled
+        lnkMapTaxes.Enabled = lnkMapProducts.Enabled
+    End Sub
+
+    ''' <summary>
+    ''' Binds a combo box to a copy of the QB list with a "&lt;Not Selected&gt;" entry first, the entry
+    ''' ValidateEntity rejects, and selects the stored ListID. An ID that is not in the list selects the
+    ''' "&lt;Not Selected&gt;" entry.
+    ''' </summary>
+    Private Sub BindQBComboBox(Of T As New)(comboBox As ComboBox, qbList As List(Of T), selectedID As String)
+        Dim notSelected As Object = New T
+        notSelected.ListID = ""
+        notSelected.Name = "<Not Selected>"
+        Dim comboList As New List(Of T)(qbList)
+        comboList.Insert(0, notSelected)
+        ClearComboBox(comboBox)
+        comboBox.DataSource = comboList
+        comboBox.DisplayMember = "Name"
+        comboBox.ValueMember = "ListID"
+        comboBox.SelectedValue = If(selectedID, "")
+        If comboBox.SelectedIndex < 0 Then comboBox.SelectedIndex = 0
     End Sub
 
     Private Function SetEntityFromEntry() As MeadowEntity
@@ -241,6 +356,75 @@ Partial Public Class AppSettingsTree
 
     End Sub
 
+    ''' <summary>
+    ''' Puts the entity fields back to the stored values of the entity selected in the list, or to a
+    ''' new empty entity when none is selected, and reopens its QB file. The initial and current entities
+    ''' are then read back from the fields, so no change is pending.
+    ''' </summary>
+    Private Sub ResetEntity()
+        Dim storedEntity As New MeadowEntity With {.ReceiptLastProcessed = defaultProcessDate, .BillLastProcessed = defaultProcessDate}
+        If lbEntity.SelectedIndex >= 0 Then storedEntity = entitySettingsList(lbEntity.SelectedIndex)
+
+        initializing = True
+        If storedEntity.Id.HasValue Then
+            lblEntityID.Text = storedEntity.Id.ToString
+        Else
+            lblEntityID.Text = ""
+        End If
+        txtEntityName.Text = storedEntity.EntityName
+        txtMeadowID.Text = storedEntity.MeadowID
+        txtAPIClientKey.Text = storedEntity.MeadowAPIClientKey
+        cmbEntityQBFile.SelectedValue = If(storedEntity.QBFullFileName, "")
+        cbExciseInCOGS.Checked = If(storedEntity.ExciseInCOGS, False)
+        cbDebitRoundUp.Checked = storedEntity.DebitRoundUp
+        txtDebitRoundUpInterval.Text = storedEntity.DebitRoundUpInterval.ToString
+        cbShowDiscount.Checked = If(storedEntity.ShowDiscount, False)
+        cbShowReturn.Checked = If(storedEntity.ShowReturn, False)
+        cbDetailSalesCOGS.Checked = storedEntity.DetailSalesCOGS
+        cbBreakoutAdultMedical.Checked = If(storedEntity.BreakoutAdultMedical, False)
+        dtReceiptLastProcessed.Value = storedEntity.ReceiptLastProcessed
+        If processingBills Then
+            dtBillLastProcessed.Value = storedEntity.BillLastProcessed
+            cbBillMeadowIDRefNum.Checked = If(storedEntity.BillMeadowIDRefNum, False)
+            cbBillUseVendorMap.Checked = If(storedEntity.BillUseVendorMap, False)
+        End If
+        ' The controls that follow the options are set as the options' handlers would set them.
+        lblDebitRoundUpInterval.Visible = cbDebitRoundUp.Checked
+        txtDebitRoundUpInterval.Visible = cbDebitRoundUp.Checked
+        lblDiscountItem.Visible = cbShowDiscount.Checked
+        cmbDiscountItem.Visible = cbShowDiscount.Checked
+        lblReturnItem.Visible = cbShowReturn.Checked
+        cmbReturnItem.Visible = cbShowReturn.Checked
+        lblVendorXref.Visible = cbBillUseVendorMap.Checked
+        dgvVendorXref.Visible = cbBillUseVendorMap.Checked
+        initializing = False
+        UpdateMeadowTestButton()
+
+        ' The stored entity itself is never edited. UpdateQBControls selects its IDs and vendor map,
+        ' and both entities are then built from the fields with copies of its mappings.
+        currentEntity = storedEntity
+        If Not String.IsNullOrEmpty(ActiveQBFileAndPath) Then CloseQBFile()
+        UpdateQBControls()
+        initialEntity = SetEntityFromEntry()
+        currentEntity = SetEntityFromEntry()
+        For Each ent As MeadowEntity In {initialEntity, currentEntity}
+            ent.ProductXref = New List(Of ProductXref)(storedEntity.ProductXref)
+            ent.PaymentItemXref = New List(Of PaymentXref)(storedEntity.PaymentItemXref)
+            ent.TaxItemXref = New List(Of MeadowXref)(storedEntity.TaxItemXref)
+        Next
+
+        lbEntityLastIndex = lbEntity.SelectedIndex
+        If lbEntityLastIndex >= 0 Then
+            btnEntityAddUpdate.Text = "Update"
+            btnEntityClear.Text = "Reset"
+        Else
+            btnEntityAddUpdate.Text = "Add"
+            btnEntityClear.Text = "Clear"
+        End If
+        btnEntityAddUpdate.Enabled = Not String.IsNullOrEmpty(txtEntityName.Text)
+        btnEntityDelete.Enabled = lbEntityLastIndex >= 0
+    End Sub
+
     Private Sub ResetEntityListbox()
         ' The flag stays set while the list box is rebound, because rebinding fires selection
         ' events. Code that checks the flag can ignore those events.
@@ -249,6 +433,8 @@ Partial Public Class AppSettingsTree
         ' The DataSource is cleared first because List(Of T) raises no change events. Assigning
         ' the same list reference again would not make the list box re-read the removed or added
         ' entries.
+        ' For the same reason the binding position is brought back within the list after a removal.
+        CType(Me.BindingContext(Me.entitySettingsList), CurrencyManager).Refresh()
         Me.lbEntity.DataSource = Me.entitySettingsList
         Me.lbEntity.DisplayMember = "EntityName"
         Me.lbEntity.ValueMember = "Id"

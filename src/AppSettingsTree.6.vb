@@ -312,6 +312,30 @@ Partial Public Class AppSettingsTree
         End If
     End Sub
 
+    Private Sub btnEntityAddUpdate_Click(sender As Object, e As System.EventArgs) Handles btnEntityAddUpdate.Click
+        ' The button stays inside the panel, so the panel's add/update path is run here.
+        panEntity_Validating(sender, New System.ComponentModel.CancelEventArgs())
+    End Sub
+
+    Private Sub btnEntityClear_Click(sender As Object, e As System.EventArgs) Handles btnEntityClear.Click
+        ' Clear empties the fields for a new entity, and Reset restores the selected entity.
+        ResetEntity()
+    End Sub
+
+    Private Sub lbEntity_SelectedIndexChanged(sender As Object, e As System.EventArgs) Handles lbEntity.SelectedIndexChanged
+        If Not initializing Then
+            ResetEntity()
+        End If
+    End Sub
+
+    Private Sub txtEntityName_TextChanged(sender As System.Object, e As System.EventArgs) Handles txtEntityName.TextChanged
+        If Not initializing Then
+            currentEntity.EntityName = txtEntityName.Text.Trim
+            ' An entity needs a name before it can be added or updated.
+            btnEntityAddUpdate.Enabled = Not String.IsNullOrEmpty(txtEntityName.Text.Trim)
+        End If
+    End Sub
+
     Private Sub txtMeadowID_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txtMeadowID.Validating
         Dim mID = 0
         ' Blank text fails TryParse, so the Meadow ID can never be left empty. Values below 1 are
@@ -362,7 +386,7 @@ Partial Public Class AppSettingsTree
         End If
     End Sub
 
-    Private Sub cbExciseInCOGS_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub cbExciseInCOGS_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles cbExciseInCOGS.CheckedChanged
         If Not initializing Then
             currentEntity.ExciseInCOGS = cbExciseInCOGS.Checked
         End If
@@ -418,7 +442,7 @@ Partial Public Class AppSettingsTree
         End If
     End Sub
 
-    Private Sub dtInvAdjustProcessed_ValueChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub dtInvAdjustProcessed_ValueChanged(sender As System.Object, e As System.EventArgs) Handles dtInvAdjustProcessed.ValueChanged
         If Not initializing Then
             currentEntity.InvAdjustLastProcessed = dtInvAdjustProcessed.Value.Date
         End If
@@ -436,31 +460,31 @@ Partial Public Class AppSettingsTree
         End If
     End Sub
 
-    Private Sub cmbLoyaltyItem_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub cmbLoyaltyItem_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmbLoyaltyItem.SelectedIndexChanged
         If Not initializing Then
             currentEntity.QBLoyaltyItemID = cmbLoyaltyItem.SelectedValue
         End If
     End Sub
 
-    Private Sub cmbFeesItem_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub cmbFeesItem_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmbFeesItem.SelectedIndexChanged
         If Not initializing Then
             currentEntity.QbFeesItemID = cmbFeesItem.SelectedValue
         End If
     End Sub
 
-    Private Sub cmbCreditItem_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub cmbCreditItem_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmbCreditItem.SelectedIndexChanged
         If Not initializing Then
             currentEntity.QbCreditItemID = cmbCreditItem.SelectedValue
         End If
     End Sub
 
-    Private Sub cmbAdjustmentItem_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub cmbAdjustmentItem_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmbAdjustmentItem.SelectedIndexChanged
         If Not initializing Then
             currentEntity.QbAdjustmentItemID = cmbAdjustmentItem.SelectedValue
         End If
     End Sub
 
-    Private Sub cmbSalesTaxOffestItem_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub cmbSalesTaxOffestItem_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmbTotalSalesOffestItem.SelectedIndexChanged
         If Not initializing Then
             currentEntity.QBTotalSalesOffsetItemID = cmbTotalSalesOffestItem.SelectedValue
         End If
@@ -508,7 +532,7 @@ Partial Public Class AppSettingsTree
         currentEntity.DebitRoundUpInterval = CInt(txtDebitRoundUpInterval.Text)
     End Sub
 
-    Private Sub cbShowDiscount_CheckedChanged(sender As Object, e As System.EventArgs)
+    Private Sub cbShowDiscount_CheckedChanged(sender As Object, e As System.EventArgs) Handles cbShowDiscount.CheckedChanged
         If Not initializing Then
             ' With no active discount item, the option cannot be turned on. The box is unchecked
             ' again and the message says why.
@@ -530,7 +554,7 @@ Partial Public Class AppSettingsTree
         End If
     End Sub
 
-    Private Sub cmbDiscountItem_SelectedIndexChanged(sender As Object, e As System.EventArgs)
+    Private Sub cmbDiscountItem_SelectedIndexChanged(sender As Object, e As System.EventArgs) Handles cmbDiscountItem.SelectedIndexChanged
         If Not initializing Then
             ' SelectedIndex -1 means nothing is selected. The item ID is then stored as "" instead
             ' of reading SelectedValue.
@@ -541,7 +565,7 @@ Partial Public Class AppSettingsTree
             End If
         End If
     End Sub
-    Private Sub cbShowReturn_CheckedChanged(sender As Object, e As System.EventArgs)
+    Private Sub cbShowReturn_CheckedChanged(sender As Object, e As System.EventArgs) Handles cbShowReturn.CheckedChanged
         If Not initializing Then
             ' Same rule as discounts: with no active return item the option is switched back off.
             If qbReturnItemList.Count = 0 And cbShowReturn.Checked Then
@@ -560,7 +584,7 @@ Partial Public Class AppSettingsTree
         End If
     End Sub
 
-    Private Sub cbDetailSalesCOGS_CheckedChanged(sender As Object, e As System.EventArgs)
+    Private Sub cbDetailSalesCOGS_CheckedChanged(sender As Object, e As System.EventArgs) Handles cbDetailSalesCOGS.CheckedChanged
         If Not initializing Then
             currentEntity.DetailSalesCOGS = cbDetailSalesCOGS.Checked
             cmbInvAssetAccount.Enabled = False
@@ -594,7 +618,7 @@ Partial Public Class AppSettingsTree
             currentEntity.GroupAdultMedicalBy = cmbGroupAdultMedicalBy.SelectedItem
         End If
     End Sub
-    Private Sub cmbReturnItem_SelectedIndexChanged(sender As Object, e As System.EventArgs)
+    Private Sub cmbReturnItem_SelectedIndexChanged(sender As Object, e As System.EventArgs) Handles cmbReturnItem.SelectedIndexChanged
         If Not initializing Then
             If Not cmbReturnItem.SelectedIndex < 0 Then
                 currentEntity.QBReturnItemID = cmbReturnItem.SelectedValue

@@ -172,7 +172,7 @@ Partial Public Class AppSettingsTree
 
     End Sub
 
-    Private Sub dgvInvAdjustXref_RowValidating(sender As Object, e As DataGridViewCellCancelEventArgs)
+    Private Sub dgvInvAdjustXref_RowValidating(sender As Object, e As DataGridViewCellCancelEventArgs) Handles dgvInvAdjustXref.RowValidating
 
         If initializing = True Then Exit Sub
         If dgvInvAdjustXref.Rows(e.RowIndex).IsNewRow = False Then
@@ -205,7 +205,7 @@ Partial Public Class AppSettingsTree
         End If
 
     End Sub
-    Private Sub dgvInvAdjustXref_RowValidated(sender As Object, e As DataGridViewCellEventArgs)
+    Private Sub dgvInvAdjustXref_RowValidated(sender As Object, e As DataGridViewCellEventArgs) Handles dgvInvAdjustXref.RowValidated
 
         'build list of current grid row values for mapping Meadow Inventory.Adjust.{reason} to QB Account
         If initializing = True Then Exit Sub
@@ -231,7 +231,7 @@ Partial Public Class AppSettingsTree
 
     End Sub
 
-    Private Sub dgvInvAdjustXref_RowEnter(sender As Object, e As DataGridViewCellEventArgs)
+    Private Sub dgvInvAdjustXref_RowEnter(sender As Object, e As DataGridViewCellEventArgs) Handles dgvInvAdjustXref.RowEnter
 
         If initializing = True Then Exit Sub
         If Me.dgvInvAdjustXref.Rows(e.RowIndex).IsNewRow Then
@@ -241,7 +241,7 @@ Partial Public Class AppSettingsTree
 
     End Sub
 
-    Private Sub btnQBDesktop_Click(sender As Object, e As EventArgs)
+    Private Sub btnQBDesktop_Click(sender As Object, e As EventArgs) Handles btnQBDesktop.Click
 
         ' The button caption doubles as the mode flag. "New" clears the fields and any other
         ' caption connects to QuickBooks, so renaming the caption changes behavior.
@@ -353,7 +353,7 @@ Partial Public Class AppSettingsTree
         txtQBVersion.Text = qbHostQuery.GetHostQuery(qbconn, qbResponse).ProductName
 
     End Sub
-    Private Sub btnSaveQBFiles_Click(sender As Object, e As EventArgs)
+    Private Sub btnSaveQBFiles_Click(sender As Object, e As EventArgs) Handles btnSaveQBFiles.Click
 
         ' changemode is True on the save path and False on the delete path, and is set before
         ' SaveSettings is called.
@@ -405,7 +405,7 @@ Partial Public Class AppSettingsTree
     ''' </summary>
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
-    Private Sub btnDelete_Click(sender As Object, e As EventArgs)
+    Private Sub btnDelete_Click(sender As Object, e As EventArgs) Handles btnDelete.Click
 
         If lbQBFiles.SelectedIndex >= 0 Then
             ' The listbox index is used directly as the list index, so both must stay in the same
@@ -419,7 +419,7 @@ Partial Public Class AppSettingsTree
         End If
 
     End Sub
-    Private Sub lbQBFiles_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub lbQBFiles_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lbQBFiles.SelectedIndexChanged
 
         If initializing = True Then Exit Sub
 
@@ -491,7 +491,7 @@ Partial Public Class AppSettingsTree
 
 
     End Sub
-    Private Sub txtQBPathOrRealm_MouseHover(sender As Object, e As EventArgs)
+    Private Sub txtQBPathOrRealm_MouseHover(sender As Object, e As EventArgs) Handles txtQBPathOrRealm.MouseHover
 
         ToolTip1.SetToolTip(Me.txtQBPathOrRealm, Me.txtQBPathOrRealm.Text)
 
@@ -514,7 +514,7 @@ Partial Public Class AppSettingsTree
     ''' </summary>
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
-    Private Sub lnkMapPayments_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs)
+    Private Sub lnkMapPayments_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkMapPayments.LinkClicked
 
         Dim frm As New PaymentItemMap
         frm.LoadSettings(Me)
@@ -527,7 +527,7 @@ Partial Public Class AppSettingsTree
     ''' </summary>
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
-    Private Sub lnkMapTaxes_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs)
+    Private Sub lnkMapTaxes_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkMapTaxes.LinkClicked
 
         Dim frm As New TaxItemMap
         frm.LoadSettings(Me)
@@ -568,7 +568,7 @@ Partial Public Class AppSettingsTree
 
     End Sub
 
-    Private Sub AppSettingsTree_FormClosing(sender As Object, e As FormClosingEventArgs)
+    Private Sub AppSettingsTree_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
 
         ' Validate returns False when the active control fails validation, such as a cancelled
         ' row, and the form stays open.
