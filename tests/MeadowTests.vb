@@ -1,6 +1,4 @@
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
 Imports AppClassHelper
 Imports Newtonsoft.Json
 
@@ -18,12 +16,7 @@ Public Class MeadowTests
     Public Sub New()
         Dim dataFile = Path.Combine(TestSupport.SetModuleState(), "meadow.json")
         File.WriteAllText(dataFile, JsonConvert.SerializeObject(TestData()))
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
-        server = MeadowServer.Server.Start(port, dataFile)
-        Global.Meadow2QBD.My.MySettings.Default.MeadowAPIURL = "http://127.0.0.1:" & port & "/"
+        server = TestSupport.StartMeadowServer(dataFile)
         AppMethodHelper.adjustLocalTime = -2
     End Sub
 

@@ -1,6 +1,4 @@
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
 Imports AppClassHelper
 Imports Newtonsoft.Json
 Imports QBSDKHelperV2.QBSDKHelper
@@ -29,12 +27,7 @@ Public Class PostingTests
         File.Copy(Path.Combine(binFolder, "SampleCompany.xml"), companyFile)
         dataFile = Path.Combine(folder, "meadow.json")
         WriteData()
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
-        server = MeadowServer.Server.Start(port, dataFile)
-        Global.Meadow2QBD.My.MySettings.Default.MeadowAPIURL = "http://127.0.0.1:" & port & "/"
+        server = TestSupport.StartMeadowServer(dataFile)
         AppMethodHelper.adjustLocalTime = 0
 
         Dim stored As New AppSettings

@@ -1,6 +1,4 @@
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.Reflection
 Imports AppClassHelper
 Imports Newtonsoft.Json
@@ -56,12 +54,7 @@ Public Class SettingsDialogTests
                                  .taxes = {New With {.description = "Sales Tax", .rate = 7.25, .type = "sales", .included = False, .amount = 181}},
                                  .payments = {New With {.name = "Cash", .amount = 2681, .finalAmount = 2681}}}},
             .returns = New Object() {}, .purchaseOrders = New Object() {}}))
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port As Integer = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
-        server = MeadowServer.Server.Start(port, dataFile)
-        Global.Meadow2QBD.My.MySettings.Default.MeadowAPIURL = "http://127.0.0.1:" & port & "/"
+        server = TestSupport.StartMeadowServer(dataFile)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

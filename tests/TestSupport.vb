@@ -49,6 +49,19 @@ Public Module TestSupport
     End Function
 
     ''' <summary>
+    ''' Starts the Meadow API stand-in on a free port of this machine, serving the data file, and
+    ''' points the program's Meadow API URL at it.
+    ''' </summary>
+    Public Function StartMeadowServer(dataFile As String) As MeadowServer.Server
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port As Integer = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        Global.Meadow2QBD.My.MySettings.Default.MeadowAPIURL = "http://127.0.0.1:" & port & "/"
+        Return MeadowServer.Server.Start(port, dataFile)
+    End Function
+
+    ''' <summary>
     ''' Runs the action and hands each form of type TForm that it shows to handle, which closes it.
     ''' </summary>
     Public Sub HandleForms(Of TForm As Form)(action As Action, handle As Action(Of TForm))
