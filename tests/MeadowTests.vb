@@ -101,13 +101,23 @@ Public Class MeadowTests
                        form.txtAPIClientKey.Text = key
                        form.txtMeadowID.Text = meadowId
                        Return TestSupport.CloseMessageBoxes(
-                           Sub() GetType(AppSettingsTree).GetMethod("btnTestAPIConnection_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
-                                     Invoke(form, {form.btnTestAPIConnection, EventArgs.Empty})).Single
+                           Sub() TestSupport.CallPrivate(form, "btnTestAPIConnection_Click", form.btnTestAPIConnection, EventArgs.Empty)).Single
                    End Function
 
         Assert.StartsWith("Connection to Meadow was successful.", test(ClientKey, "MDW-1001"))
         Assert.StartsWith("Connection to Meadow failed.", test(ClientKey, "MDW-9999"))
         Assert.StartsWith("Connection to Meadow failed.", test("wrong-key", "MDW-1001"))
+
+        ' The MeadowSandbox switch sends the calls to the sandbox URL.
+        Dim settings = Global.Meadow2QBD.My.MySettings.Default
+        settings.MeadowSandboxAPIURL = settings.MeadowAPIURL
+        settings.MeadowAPIURL = "http://127.0.0.1:1/"
+        AppMethodHelper.isMeadowSandbox = True
+        Try
+            Assert.StartsWith("Connection to Meadow was successful.", test(ClientKey, "MDW-1001"))
+        Finally
+            AppMethodHelper.isMeadowSandbox = False
+        End Try
         form.Dispose()
     End Sub
 
