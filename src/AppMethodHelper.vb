@@ -220,10 +220,10 @@ Module AppMethodHelper
 		End If
 
 		'set core log files
-		logFile = logFolder & "\Processing_" & Date.Now.ToString("yyyyMMdd") & ".Log"
-		' The names include the day the method was called, for example Processing_yyyyMMdd.Log. A
+		logFile = logFolder & "\Processing_" & Date.Now.ToString("yyyyMMdd") & ".log"
+		' The names include the day the method was called, for example Processing_yyyyMMdd.log. A
 		' run that crosses midnight keeps writing to the starting day's files.
-		logErrorFile = logFolder & "\Processing_Error_" & Date.Now.ToString("yyyyMMdd") & ".Log"
+		logErrorFile = logFolder & "\Processing_Error_" & Date.Now.ToString("yyyyMMdd") & ".log"
 
 	End Sub
 

@@ -30,20 +30,25 @@ Public Class StartTests
     <Fact>
     Public Sub DeleteOldLogsKeepsTheLogsWithinRetention()
         TestSupport.SetModuleState()
-        Dim oldLog As String = Path.Combine(AppMethodHelper.logFolder, "Processing_20261001.log")
-        Dim newLog As String = Path.Combine(AppMethodHelper.logFolder, "Processing_20261214.log")
-        File.WriteAllText(oldLog, "")
-        File.WriteAllText(newLog, "")
-        ' Mono on Linux reports the last write time as the creation time.
-        For Each logAge In {(oldLog, -31), (newLog, -30)}
-            File.SetCreationTime(logAge.Item1, Date.Now.AddDays(logAge.Item2))
-            File.SetLastWriteTime(logAge.Item1, Date.Now.AddDays(logAge.Item2))
+        ' The logs as EstablishFoldersAndFiles names them, 31 and 30 days old.
+        Dim today As String = Date.Now.ToString("yyyyMMdd")
+        Dim logs As New List(Of String)
+        For Each age As Integer In {-31, -30}
+            For Each logName As String In {AppMethodHelper.logFile, AppMethodHelper.logErrorFile}
+                Dim log As String = Path.Combine(AppMethodHelper.logFolder, logName.Split("\"c).Last.Replace(today, Date.Now.AddDays(age).ToString("yyyyMMdd")))
+                File.WriteAllText(log, "")
+                ' Mono on Linux reports the last write time as the creation time.
+                File.SetCreationTime(log, Date.Now.AddDays(age))
+                File.SetLastWriteTime(log, Date.Now.AddDays(age))
+                logs.Add(log)
+            Next
         Next
 
+        ' As Main_Load prunes them.
+        AppMethodHelper.DeleteOldLogs(AppMethodHelper.logFile, "Processing_Error_*.log", 30)
         AppMethodHelper.DeleteOldLogs(AppMethodHelper.logFile, "Processing_*.log", 30)
 
-        Assert.False(File.Exists(oldLog))
-        Assert.True(File.Exists(newLog))
+        Assert.Equal({False, False, True, True}, logs.Select(Function(log) File.Exists(log)))
     End Sub
 
     <Fact>
