@@ -87,6 +87,9 @@ Partial Public Class AppSettingsTree
       ' This records the folder as it stood when the form loaded.
       origAppFolder = appFolder
       AdjustControlPositions()
+      ' The tree has the focus first, as on Windows. Mono would give it to the Entity panel, whose
+      ' Validating then runs on the first click in the tree before any entity is set.
+      ActiveControl = tvSettings
     Catch ex As Exception
       MessageBox.Show("Error Initializing AppSettingsTree Form: " & vbLf & vbLf & ex.Message, "Initialize Error", MessageBoxButtons.OK)
     End Try

@@ -211,6 +211,9 @@ Partial Public Class AppSettingsTree
                     If currentEntity.QBFullFileName > "" Then
                         cbo = cmbEntityQBFile.SelectedValue
                     End If
+                    ' The combo keeps its own position in the list, apart from the QB Files list
+                    ' box bound to the same list.
+                    cmbEntityQBFile.BindingContext = New BindingContext
                     ' Clearing DataSource first makes the combo re-read the list. Assigning the
                     ' same List instance again would not rebuild its items.
                     cmbEntityQBFile.DataSource = Nothing

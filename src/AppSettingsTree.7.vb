@@ -575,6 +575,14 @@ Partial Public Class AppSettingsTree
         If Not Me.Validate Then e.Cancel = True
 
     End Sub
+
+    ''' <summary>
+    ''' Closing validates as Validate does, the active control only. Mono validates every control
+    ''' here when the form closes, which refused Exit over fields the user never entered.
+    ''' </summary>
+    Public Overrides Function ValidateChildren() As Boolean
+        Return Me.Validate
+    End Function
     Private Sub btnTestAPIConnection_Click(sender As Object, e As EventArgs) Handles btnTestAPIConnection.Click
 
         Dim apiError As String = ""

@@ -363,8 +363,7 @@ Partial Public Class Main
             lblStatus.Text = ""
             lblStatus.Refresh()
 
-            ' Bills opens no connection of its own; this closes any connection left by an earlier
-            ' run.
+            ' ProcessBills opens the connection to the location's file; this closes it.
             If qbconn IsNot Nothing Then qbconn.Close()
             qbComp = Nothing
             ActiveQBFileAndPath = ""
@@ -629,9 +628,8 @@ Partial Public Class Main
                             appSettings = New AppClassHelper.AppSettings(My.Settings.CommonDataFolder)
 
                             EstablishFoldersAndFiles()
-                            initializing = True
+                            ' Rebuilt with the flag down, so this handler reads the location again.
                             SetupLocationSelection()
-                            initializing = False
                         End If
 
                     End If

@@ -12,14 +12,16 @@ Partial Public Class Main
 
         entityList = New List(Of MeadowEntity)()
 
-        ' Resetting DataSource can raise selection events; this flag marks that window.
+        ' Resetting DataSource can raise selection events; this flag marks that window. A caller
+        ' that raised the flag keeps it over the whole rebuild.
+        Dim saveInit As Boolean = initializing
         initializing = True
 
         cmbSelectLocation.DataSource = Nothing
 
         cmbSelectLocation.DataBindings.Clear()
 
-        initializing = False
+        initializing = saveInit
 
         If appSettings.MeadowEntitySettings IsNot Nothing Then
 

@@ -78,6 +78,7 @@ Partial Public Class Main
 
                 ' A new connection is opened on every run, whether or not one was left open above.
                 qbconn = New QBConnection
+                connInfo.UseCurrentOpenQBFile = useCurrentOpenQBFile
                 connInfo.QbFileAndPath = entity.QBFullFileName
                 qbconn.Open(connInfo)
 

@@ -94,13 +94,20 @@ Public Class PostingTests
     End Sub
 
     <Fact>
-    Public Sub UnmappedPaymentTypePostsNoReceiptAndIsLogged()
-        EditSettings(Sub(e) e.PaymentItemXref.RemoveAll(Function(p) p.MeadowValue = "Debit"))
-        Dim shown = Run(OpenMain(), "btnProcessReceipts_Click")
+    Public Sub UnmappedCategoryPaymentAndTaxPostNoReceiptAndAreLogged()
+        EditSettings(Sub(e)
+                         e.ProductXref.RemoveAll(Function(p) p.MeadowValue = "Vapes")
+                         e.PaymentItemXref.RemoveAll(Function(p) p.MeadowValue = "Debit")
+                         e.TaxItemXref.RemoveAll(Function(t) t.MeadowValue.StartsWith("Sales Tax"))
+                     End Sub)
+        Dim shown = Assert.Single(Run(OpenMain(), "btnProcessReceipts_Click"))
 
-        Const message As String = "Meadow Payment Type ""Debit"" is not mapped. Update Payments mapping in Settings and reprocess."
-        Assert.Contains(message, Assert.Single(shown))
-        Assert.Contains(message, File.ReadAllText(AppMethodHelper.logErrorFile))
+        For Each message As String In {"Meadow Payment Type ""Debit"" is not mapped. Update Payments mapping in Settings and reprocess.",
+                                       "Meadow Product Type ""Vapes"" is not mapped. Update Products mapping in Settings and reprocess.",
+                                       "Meadow Tax Item ""Sales Tax-7.25-sales-False"" is not mapped. Update Taxes mapping in Settings and reprocess."}
+            Assert.Contains(message, shown)
+            Assert.Contains(message, File.ReadAllText(AppMethodHelper.logErrorFile))
+        Next
         Assert.Empty(InFile(New SalesReceiptQuery))
         Assert.Empty(InFile(New JournalEntryQuery))
         Assert.Equal(day1.AddDays(-1), StoredEntity.ReceiptLastProcessed)
@@ -133,6 +140,33 @@ Public Class PostingTests
         Assert.Equal({"Sunset Edibles Co", "7002", day2.ToShortDateString}, {newBill.VendorRef.FullName, newBill.RefNumber, newBill.TxnDate.Value.ToShortDateString})
         Assert.Equal({"Inventory Asset 200.00", "Excise Tax Expense 12.00"}, newBill.LineExpenseList.Select(Function(l) $"{l.AccountRef.FullName} {l.Amount:0.00}"))
         Assert.Equal(day2, StoredEntity.BillLastProcessed)
+    End Sub
+
+    <Fact>
+    Public Sub BillsGoToTheLocationsFileAfterSettingsQBFilesWasVisited()
+        Dim openFile As String = Path.Combine(folder, "Open.xml")
+        File.Copy(companyFile, openFile)
+        Environment.SetEnvironmentVariable(QBConnection.OpenCompanyVariable, openFile)
+        Dim mainForm = OpenMain()
+        Try
+            ' File > Settings, QB Files (which connects to the file open in QuickBooks), Exit.
+            Assert.Empty(TestSupport.CloseMessageBoxes(
+                Sub() TestSupport.HandleForms(Of AppSettingsTree)(
+                    Sub() TestSupport.CallPrivate(mainForm, "menuFileSettingsTree_Click", mainForm, EventArgs.Empty),
+                    Sub(dialog)
+                        dialog.tvSettings.SelectedNode = dialog.tvSettings.Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "QB Files")
+                        dialog.btnExit.PerformClick()
+                    End Sub)))
+            mainForm.cmbSelectLocation.SelectedIndex = 1
+            Assert.Empty(Run(mainForm, "btnProcessBills_Click"))
+        Finally
+            Environment.SetEnvironmentVariable(QBConnection.OpenCompanyVariable, Nothing)
+        End Try
+
+        Assert.Equal({"7001"}, InFile(New BillQuery).Select(Function(b) b.RefNumber))
+        Dim openConn As New QBConnection
+        openConn.Open(New QBConnectionInfo With {.QbFileAndPath = openFile})
+        Assert.Empty(New BillQuery().QueryList(openConn, Nothing))
     End Sub
 
     <Fact>

@@ -73,7 +73,11 @@ Public Class SettingsDialogTests
         SelectNode(node)
     End Sub
 
+    ''' <summary>
+    ''' Selects the tree node with the text as a click does: the tree takes the focus first.
+    ''' </summary>
     Private Sub SelectNode(node As String)
+        form.ActiveControl = form.tvSettings
         form.tvSettings.SelectedNode = form.tvSettings.Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = node)
     End Sub
 
@@ -101,31 +105,73 @@ Public Class SettingsDialogTests
         update.PerformClick()
     End Sub
 
+    ''' <summary>
+    ''' Starts as Main_Load goes on after a login (ResetForm): the setup prompt is answered with the
+    ''' answers and the settings dialog it opens is driven by the steps, then closed with Exit, which
+    ''' must close it. Returns the main form and the boxes of the start.
+    ''' </summary>
+    Private Function StartAndSetUp(steps As Action, ParamArray answers As DialogResult()) As (mainForm As Main, shown As List(Of String))
+        Dim mainForm As New Main
+        TestSupport.SetPrivate(mainForm, "hideGUI", True)
+        Dim shown As List(Of String) = Nothing
+        Dim failure As Exception = Nothing
+        Dim closedByExit As Boolean
+        TestSupport.HandleForms(Of AppSettingsTree)(
+            Sub() shown = TestSupport.CloseMessageBoxes(Sub() TestSupport.CallPrivate(mainForm, "ResetForm"), answers),
+            Sub(dialog)
+                form = dialog
+                Try
+                    steps()
+                    form.btnExit.PerformClick()
+                Catch ex As Exception
+                    failure = ex
+                End Try
+                closedByExit = Not form.Visible
+                ' A dialog that refused to close is disposed, so the start goes on and the test fails.
+                If form.Visible Then form.Dispose()
+                form = Nothing
+            End Sub)
+        If failure IsNot Nothing Then Throw New Exception("In the settings dialog: " & failure.Message, failure)
+        Assert.True(closedByExit, "Exit did not close the settings dialog.")
+        Return (mainForm, shown)
+    End Function
+
     <Fact>
-    Public Sub GeneralIsValidatedAndQBFilesAddsAndDeletesTheOpenCompanyFile()
-        OpenDialog("General")
-        form.txtLogRetention.Text = "abc"
-        Assert.Contains("Log Retention Days must be a positive integer.", TestSupport.CloseMessageBoxes(Sub() form.btnSave.PerformClick()).Single)
-        Assert.False(File.Exists(Path.Combine(folder, "Meadow2QBD.XML")))
-        form.txtLogRetention.Text = "45"
-        form.btnSave.PerformClick()
-        Assert.Equal(45, Saved.LogFileRetention)
+    Public Sub FirstStartSavesGeneralAndTheQBFileThatANewLocationThenUses()
+        StartAndSetUp(
+            Sub()
+                SelectNode("General")
+                form.txtLogRetention.Text = "abc"
+                Assert.Contains("Log Retention Days must be a positive integer.", TestSupport.CloseMessageBoxes(Sub() form.btnSave.PerformClick()).Single)
+                Assert.False(File.Exists(Path.Combine(folder, "Meadow2QBD.XML")))
+                form.txtLogRetention.Text = "45"
+                form.btnSave.PerformClick()
+                Assert.Equal(45, Saved.LogFileRetention)
 
-        ' The QB Files node connects to the file open in QuickBooks; Save adds it.
-        SelectNode("QB Files")
-        Assert.Equal("Meadow Sample Dispensary", form.txtQBCompanyName.Text)
-        form.btnSaveQBFiles.PerformClick()
-        Dim qbFile As QBFileInfo = Saved.QBFileInfoList.Single
-        Assert.Equal({"Meadow Sample Dispensary", companyFile}, {qbFile.QBCompanyname, qbFile.QBPathOrRealm})
-        Assert.Equal(45, Saved.LogFileRetention)
+                ' The QB Files node connects to the file open in QuickBooks; Save adds it.
+                SelectNode("QB Files")
+                Assert.Equal("Meadow Sample Dispensary", form.txtQBCompanyName.Text)
+                form.btnSaveQBFiles.PerformClick()
+                Dim qbFile As QBFileInfo = Saved.QBFileInfoList.Single
+                Assert.Equal({"Meadow Sample Dispensary", companyFile}, {qbFile.QBCompanyname, qbFile.QBPathOrRealm})
+                Assert.Equal(45, Saved.LogFileRetention)
 
-        ' Selecting it shows it for editing; Delete removes it.
-        form.lbQBFiles.SelectedIndex = 0
-        Assert.Equal(companyFile, form.txtQBPathOrRealm.Text)
-        form.btnDelete.PerformClick()
-        Assert.Empty(Saved.QBFileInfoList)
-        form.btnQBDesktop.PerformClick()
-        Assert.Equal(companyFile, form.txtQBPathOrRealm.Text)
+                ' Selecting it shows it for editing; Delete removes it; a new visit of the node adds it again.
+                form.lbQBFiles.SelectedIndex = 0
+                Assert.Equal(companyFile, form.txtQBPathOrRealm.Text)
+                form.btnDelete.PerformClick()
+                Assert.Empty(Saved.QBFileInfoList)
+                SelectNode("General")
+                SelectNode("QB Files")
+                form.btnSaveQBFiles.PerformClick()
+
+                ' A new location can use the file at once: its lists fill the QB boxes.
+                SelectNode("Entity")
+                form.cmbEntityQBFile.SelectedValue = companyFile
+                Assert.True(form.lnkMapPayments.Enabled)
+                Assert.Contains("Meadow Sales", form.cmbSalesRecCustomer.Items.Cast(Of Customer).Select(Function(c) c.Name))
+            End Sub, DialogResult.Yes)
+        Assert.Equal(companyFile, Saved.QBFileInfoList.Single.QBPathOrRealm)
     End Sub
 
     ''' <summary>
@@ -140,11 +186,25 @@ Public Class SettingsDialogTests
     End Sub
 
     <Fact>
-    Public Sub LocationIsAddedWithItsItemsAndMapsAfterTheMissingItemIsShown()
+    Public Sub LocationIsAddedAfterAMistakenMeadowIDAndTheStartListsIt()
         StoreSettings()
-        OpenDialog("Entity")
+        Dim start = StartAndSetUp(AddressOf AddLocation, DialogResult.Yes)
+
+        Assert.Equal({"The setup process is incomplete. Do you want to complete the setup?"}, start.shown)
+        Assert.Equal({"Main Street"}, start.mainForm.cmbSelectLocation.Items.Cast(Of MeadowEntity).Select(Function(l) l.EntityName))
+        Assert.True(start.mainForm.btnProcessReceipts.Enabled)
+    End Sub
+
+    ''' <summary>
+    ''' Adds a location with its items and maps, after the Meadow ID mistake and the missing item
+    ''' are shown.
+    ''' </summary>
+    Private Sub AddLocation()
+        SelectNode("Entity")
         form.txtEntityName.Text = "Main Street"
         form.ActiveControl = form.txtMeadowID
+        form.txtMeadowID.Text = "0"
+        Assert.Equal({"The Meadow ID must be greater than 0"}, TestSupport.CloseMessageBoxes(Sub() form.ActiveControl = form.txtAPIClientKey))
         form.txtMeadowID.Text = "1001"
         form.ActiveControl = form.txtAPIClientKey
         form.txtAPIClientKey.Text = ClientKey

@@ -36,14 +36,12 @@ Public Module TestSupport
     Public Function CloseMessageBoxes(action As Action, ParamArray answers As DialogResult()) As List(Of String)
         Dim shown As New List(Of String)
         Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
-        WatchForms(action,
+        WatchForms(action, Function(shownForm) shownForm.GetType.Name = "MessageBoxForm",
             Sub(box)
-                If box.GetType.Name = "MessageBoxForm" Then
-                    shown.Add(CStr(box.GetType.GetField("msgbox_text", flags).GetValue(box)))
-                    Dim buttons As MessageBoxButtons = CType(box.GetType.GetField("msgbox_buttons", flags).GetValue(box), MessageBoxButtons)
-                    box.DialogResult = If(shown.Count <= answers.Length, answers(shown.Count - 1),
-                                          If(buttons = MessageBoxButtons.OK, DialogResult.OK, If(buttons = MessageBoxButtons.YesNo, DialogResult.No, DialogResult.Cancel)))
-                End If
+                shown.Add(CStr(box.GetType.GetField("msgbox_text", flags).GetValue(box)))
+                Dim buttons As MessageBoxButtons = CType(box.GetType.GetField("msgbox_buttons", flags).GetValue(box), MessageBoxButtons)
+                box.DialogResult = If(shown.Count <= answers.Length, answers(shown.Count - 1),
+                                      If(buttons = MessageBoxButtons.OK, DialogResult.OK, If(buttons = MessageBoxButtons.YesNo, DialogResult.No, DialogResult.Cancel)))
             End Sub)
         Return shown
     End Function
@@ -65,23 +63,33 @@ Public Module TestSupport
     ''' Runs the action and hands each form of type TForm that it shows to handle, which closes it.
     ''' </summary>
     Public Sub HandleForms(Of TForm As Form)(action As Action, handle As Action(Of TForm))
-        WatchForms(action, Sub(shownForm) If TypeOf shownForm Is TForm Then handle(CType(shownForm, TForm)))
+        WatchForms(action, Function(shownForm) TypeOf shownForm Is TForm, Sub(shownForm) handle(CType(shownForm, TForm)))
     End Sub
 
+    Private ReadOnly watches As New List(Of Func(Of Form, Boolean))
+
     ''' <summary>
-    ''' Visits each form shown while the action runs (in the modal loops it starts), once.
+    ''' Visits each form shown while the action runs (in the modal loops it starts), once, that it
+    ''' takes. A form goes to the innermost watch that takes it, so nested watches do not race.
     ''' </summary>
-    Private Sub WatchForms(action As Action, visit As Action(Of Form))
+    Private Sub WatchForms(action As Action, takes As Func(Of Form, Boolean), visit As Action(Of Form))
         Dim seen As New HashSet(Of Form)
+        ' A closure of its own, so that two watches that take the same forms differ.
+        Dim watch As Func(Of Form, Boolean) = Function(shownForm) takes(shownForm)
+        watches.Add(watch)
         Using timer As New Timer With {.Interval = 50}
             AddHandler timer.Tick,
                 Sub()
                     For Each shownForm As Form In Application.OpenForms.Cast(Of Form).ToList
-                        If shownForm.Visible AndAlso seen.Add(shownForm) Then visit(shownForm)
+                        If shownForm.Visible AndAlso watches.LastOrDefault(Function(w) w(shownForm)) Is watch AndAlso seen.Add(shownForm) Then visit(shownForm)
                     Next
                 End Sub
             timer.Start()
-            action()
+            Try
+                action()
+            Finally
+                watches.Remove(watch)
+            End Try
         End Using
     End Sub
 
