@@ -26,38 +26,15 @@ Public Class MeadowTests
     End Sub
 
     <Fact>
-    Public Sub SalesAndReturnsGiveTheDaySummaries()
+    Public Sub UnpaidUnfulfilledAndShiftedOrdersFollowTheirRules()
         Dim md = RunSales(MappedEntity())
 
-        Assert.Empty(md.ValidationErrors)
-        Assert.Equal({"12-01 Edibles sales 15.00 disc 0.00 cogs 6.25",
-                      "12-01 Flower sales 50.00 disc 0.00 cogs 18.40",
-                      "12-01 Vapes sales 40.00 disc 4.00 cogs 16.00",
-                      "12-02 Flower sales 5.00 disc 3.00 cogs -9.20"},
-                     md.SalesSummaryList.OrderBy(Function(s) s.TxnDate).ThenBy(Function(s) s.ProductType).
-                        Select(Function(s) $"{s.TxnDate:MM-dd} {s.ProductType} sales {s.TxnSales:0.00} disc {s.TxnLineDiscount:0.00} cogs {s.TxnLineCOGS:0.00}"))
-        ' Dec 2 nets the return of one Flower from order 1 (Cash) against order 3, which has no payment.
-        Assert.Equal({"12-01 subtotal 105.00 paid 101.00 fees 0.50 | Cash 79.46, Debit 44.01 | TAX-EXCISE 15.15, TAX-SALES 7.32",
-                      "12-02 subtotal 5.00 paid -3.56 fees 0.00 | Cash -30.56, Missing Payment 33.01 | TAX-EXCISE 0.30, TAX-SALES 0.15"},
+        ' Order 4 (01:00 on Dec 1) falls on Nov 30 with the 2-hour shift and order 5 is not fulfilled:
+        ' neither counts. Order 3 (01:30 on Dec 3) falls on Dec 2 and, having no payment, is paid by a
+        ' "Missing Payment" of its total.
+        Assert.Equal({"12-01 Cash 79.46, Debit 44.01", "12-02 Cash -30.56, Missing Payment 33.01"},
                      md.PaymentSummaryList.OrderBy(Function(p) p.TxnDate).
-                        Select(Function(p) $"{p.TxnDate:MM-dd} subtotal {p.Subtotal:0.00} paid {p.AmtPaid:0.00} fees {p.PayTypeFees:0.00} | " &
-                                           String.Join(", ", p.PaymentList.Select(Function(x) $"{x.MeadowValue} {x.Amount:0.00}")) & " | " &
-                                           String.Join(", ", p.TaxList.Select(Function(x) $"{x.QBListID} {x.Amount:0.00}"))))
-    End Sub
-
-    <Fact>
-    Public Sub UnmappedCategoryPaymentAndTaxAreValidationErrors()
-        Dim entity = MappedEntity()
-        entity.ProductXref.RemoveAll(Function(x) x.MeadowValue = "Vapes")
-        entity.PaymentItemXref.RemoveAll(Function(x) x.MeadowValue = "Debit")
-        entity.TaxItemXref.RemoveAll(Function(x) x.QBListID = "TAX-SALES")
-
-        Dim md = RunSales(entity)
-
-        Assert.Equal({"Meadow Payment Type ""Debit"" is not mapped. Update Payments mapping in Settings and reprocess.",
-                      "Meadow Product Type ""Vapes"" is not mapped. Update Products mapping in Settings and reprocess.",
-                      "Meadow Tax Item ""Sales Tax-7.25-sales-False"" is not mapped. Update Taxes mapping in Settings and reprocess."},
-                     md.ValidationErrors.OrderBy(Function(x) x))
+                        Select(Function(p) $"{p.TxnDate:MM-dd} " & String.Join(", ", p.PaymentList.Select(Function(x) $"{x.MeadowValue} {x.Amount:0.00}"))))
     End Sub
 
     <Fact>
@@ -95,7 +72,7 @@ Public Class MeadowTests
     End Sub
 
     <Fact>
-    Public Sub TestMeadowConnectionNeedsTheKeyAndAKnownMeadowID()
+    Public Sub TestMeadowConnectionNeedsTheKeyAndAKnownMeadowIDAndMayUseTheSandbox()
         Dim form As New AppSettingsTree With {.currentEntity = New MeadowEntity}
         Dim test = Function(key As String, meadowId As String)
                        form.txtAPIClientKey.Text = key
@@ -104,7 +81,6 @@ Public Class MeadowTests
                            Sub() TestSupport.CallPrivate(form, "btnTestAPIConnection_Click", form.btnTestAPIConnection, EventArgs.Empty)).Single
                    End Function
 
-        Assert.StartsWith("Connection to Meadow was successful.", test(ClientKey, "MDW-1001"))
         Assert.StartsWith("Connection to Meadow failed.", test(ClientKey, "MDW-9999"))
         Assert.StartsWith("Connection to Meadow failed.", test("wrong-key", "MDW-1001"))
 

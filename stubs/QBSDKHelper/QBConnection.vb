@@ -4,8 +4,6 @@ Namespace QBSDKHelperV2.QBSDKHelper
 
     Public Enum ActiveStatus
         ActiveOnly = 0
-        InactiveOnly = 1
-        All = 2
     End Enum
 
     Public Class QBConnectionInfo

@@ -3,19 +3,10 @@ Namespace QBSDKHelperV2.QBSDKHelper
 
     Public Enum AccountType
         AccountsPayable
-        AccountsReceivable
-        Bank
         CostOfGoodsSold
-        CreditCard
-        Equity
         Expense
-        FixedAsset
         Income
-        OtherAsset
         OtherCurrentAsset
-        OtherCurrentLiability
-        OtherExpense
-        OtherIncome
     End Enum
 
     Public Enum AssignToObject
@@ -124,7 +115,7 @@ Namespace QBSDKHelperV2.QBSDKHelper
     End Class
 
     ''' <summary>
-    ''' A list query: ActiveStatus (0 = active only), FullNameList and ListIDList filter when set.
+    ''' A list query of the active elements: FullNameList and ListIDList filter when set.
     ''' Results come sorted by full name.
     ''' </summary>
     Public Class QBListQuery(Of T As {QBListItem, New})
@@ -133,8 +124,7 @@ Namespace QBSDKHelperV2.QBSDKHelper
         Public Property ListIDList As New List(Of String)
 
         Friend Overridable Function Matches(item As T) As Boolean
-            Return (ActiveStatus = ActiveStatus.All OrElse item.IsActive = (ActiveStatus = ActiveStatus.ActiveOnly)) AndAlso
-                InList(FullNameList, item.FullName) AndAlso InList(ListIDList, item.ListID)
+            Return item.IsActive AndAlso InList(FullNameList, item.FullName) AndAlso InList(ListIDList, item.ListID)
         End Function
 
         Public Function QueryList(conn As QBConnection, ByRef response As QBResponse) As List(Of T)
@@ -200,7 +190,6 @@ Namespace QBSDKHelperV2.QBSDKHelper
     ''' </summary>
     Public Class DataExtDef
         Public Property OwnerID As String
-        Public Property DataExtName As String
         Public Property AssignToObjectList As New List(Of AssignToObject)
     End Class
 
