@@ -171,12 +171,9 @@ Public Class PostingTests
 
     <Fact>
     Public Sub ProcessSelectedRunsTheTickedTypesOnASingleDate()
-        ' Shown without Main_Load (whose licence check closes it), so that the pickers the single
-        ' date option shows are visible, as SalesReceipts and Bills require.
-        Dim mainForm As New Main
-        GetType(Form).GetEvent("Load").RemoveEventHandler(mainForm, [Delegate].CreateDelegate(GetType(EventHandler), mainForm, "Main_Load"))
-        TestSupport.SetPrivate(mainForm, "hideGUI", True)
-        mainForm.Show()
+        ' Shown, so that the pickers the single date option shows are visible, as SalesReceipts and
+        ' Bills require.
+        Dim mainForm As Main = TestSupport.ShowMainWithoutLoad()
         SelectLocation(mainForm)
         mainForm.cbSingleDate.Checked = True
         For Each picker In {mainForm.dtReceipts, mainForm.dtBills}

@@ -7,9 +7,8 @@ Imports AppClassHelper
 Public Class SettingsTests
 
     Private Shared Function Location(name As String, lastReceipt As Date) As MeadowEntity
-        Dim entity As New MeadowEntity With {.Id = Guid.NewGuid, .EntityName = name, .PartialEntityData = False,
+        Return New MeadowEntity With {.Id = Guid.NewGuid, .EntityName = name, .PartialEntityData = False,
             .ReceiptLastProcessed = lastReceipt, .BillLastProcessed = lastReceipt.AddDays(-3)}
-        Return entity
     End Function
 
     <Fact>
@@ -39,11 +38,7 @@ Public Class SettingsTests
     <Fact>
     Public Sub DecliningTheSetupEndsThePromptsAndClosesTheMainForm()
         TestSupport.SetModuleState()
-        ' Shown without Main_Load, whose licence check would close it first.
-        Dim mainForm As New Main
-        GetType(Form).GetEvent("Load").RemoveEventHandler(mainForm, [Delegate].CreateDelegate(GetType(EventHandler), mainForm, "Main_Load"))
-        TestSupport.SetPrivate(mainForm, "hideGUI", True)
-        mainForm.Show()
+        Dim mainForm As Main = TestSupport.ShowMainWithoutLoad()
         Dim shown As List(Of String)
         ' Should the prompt come back on every No, a complete location added after 2 s ends it, so
         ' that the test fails instead of hanging.

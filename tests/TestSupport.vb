@@ -94,6 +94,17 @@ Public Module TestSupport
     End Sub
 
     ''' <summary>
+    ''' A main form with hideGUI set, shown without Main_Load, whose licence check would close it.
+    ''' </summary>
+    Public Function ShowMainWithoutLoad() As Main
+        Dim mainForm As New Main
+        GetType(Form).GetEvent("Load").RemoveEventHandler(mainForm, [Delegate].CreateDelegate(GetType(EventHandler), mainForm, "Main_Load"))
+        SetPrivate(mainForm, "hideGUI", True)
+        mainForm.Show()
+        Return mainForm
+    End Function
+
+    ''' <summary>
     ''' Calls a private method of the program's forms, as its event or caller would.
     ''' </summary>
     Public Function CallPrivate(target As Object, methodName As String, ParamArray args As Object()) As Object
