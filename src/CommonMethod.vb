@@ -31,6 +31,28 @@ Public Module CommonMethod
         Dim column As New DataGridViewComboBoxColumn
         column.SortMode = If(isSortable, DataGridViewColumnSortMode.Automatic, DataGridViewColumnSortMode.NotSortable)
         InsertGridColumn(grid, column, columnIndex, columnName, dataPropertyName, isReadOnly, isVisible, width, autoSizeMode, format)
+        ' Mono's combo cell formats its value as it is, where Windows shows the display member.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then
+            RemoveHandler grid.CellFormatting, AddressOf FormatComboCell
+            AddHandler grid.CellFormatting, AddressOf FormatComboCell
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Formats a combo cell as the display member of the data source entry whose value member the
+    ''' cell holds, as Windows does.
+    ''' </summary>
+    Private Sub FormatComboCell(sender As Object, e As DataGridViewCellFormattingEventArgs)
+        Dim column As DataGridViewComboBoxColumn = If(e.ColumnIndex < 0, Nothing, TryCast(CType(sender, DataGridView).Columns(e.ColumnIndex), DataGridViewComboBoxColumn))
+        If column IsNot Nothing AndAlso column.DataSource IsNot Nothing Then
+            For Each entry As Object In CType(column.DataSource, IEnumerable)
+                If Object.Equals(CallByName(entry, column.ValueMember, CallType.Get), e.Value) Then
+                    e.Value = CallByName(entry, column.DisplayMember, CallType.Get)
+                    e.FormattingApplied = True
+                    Exit For
+                End If
+            Next
+        End If
     End Sub
 
     Private Sub InsertGridColumn(grid As DataGridView, column As DataGridViewColumn, columnIndex As Integer, columnName As String, dataPropertyName As String, isReadOnly As Boolean, isVisible As Boolean, width As Integer, autoSizeMode As String, format As String)
