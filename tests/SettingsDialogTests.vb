@@ -272,19 +272,25 @@ Public Class SettingsDialogTests
         Assert.True(form.cmbDiscountItem.Visible)
         Assert.Equal(New Date(2026, 11, 30), form.dtReceiptLastProcessed.Value)
 
-        ' Map Products shows the mapped item by name; a row set back to "<Not Selected>" is refused
-        ' by Update, which leaves the form open and the map as stored.
-        Dim shownName As Object = Nothing, boxes As List(Of String) = Nothing, stayedOpen As Boolean
+        ' Map Products shows the mapped item by name, in the cell and in its editor; picking
+        ' "<Not Selected>" stores its empty ListID, and Update refuses the row, leaving the form open
+        ' and the map as stored.
+        Dim shownNames As Object() = Nothing, storedValue As Object = Nothing, boxes As List(Of String) = Nothing, stayedOpen As Boolean
         TestSupport.HandleForms(Of ProductItemMap)(Sub() ClickLink(form.lnkMapProducts),
             Sub(map)
                 Dim itemCell As DataGridViewCell = map.dgvProductMap.Rows(0).Cells(1)
-                shownName = itemCell.FormattedValue
-                itemCell.Value = ""
+                map.dgvProductMap.CurrentCell = itemCell
+                map.dgvProductMap.BeginEdit(True)
+                Dim editor As ComboBox = map.dgvProductMap.EditingControl
+                shownNames = {itemCell.FormattedValue, editor.Text}
+                editor.SelectedIndex = 0
+                map.dgvProductMap.EndEdit()
+                storedValue = itemCell.Value
                 boxes = TestSupport.CloseMessageBoxes(Sub() map.btnUpdate.PerformClick())
                 stayedOpen = map.Visible
                 map.btnExit.PerformClick()
             End Sub)
-        Assert.Equal({"Flower", "QuickBooks Item, Inventory Asset, and Cost of Goods Sold accounts must be selected"}, {shownName, boxes.Single})
+        Assert.Equal({"Flower", "Flower", "", "QuickBooks Item, Inventory Asset, and Cost of Goods Sold accounts must be selected"}, {shownNames(0), shownNames(1), storedValue, boxes.Single})
         Assert.True(stayedOpen)
         Assert.Equal(FlowerID, form.currentEntity.ProductXref.Single.QBItemListID)
 
