@@ -168,8 +168,9 @@ Public Class MeadowData
                     ' and by the line's unit price share of the order total. The line's own
                     ' discount is added in full, not scaled by quantity. All inputs are cents.
                     ' Example: return 1 of 2, unitPrice 1000, totalPrice 4000, order discount 400,
-                    ' line discount 50 gives (0.5 × 100 + 50) / 100 = 1.00.
-                    SalesSummary.TxnLineDiscount = (((returnLineitem.quantity / meadowOrderLineItem.quantity) * (meadowOrderLineItem.unitPrice / meadowOrder.totalPrice * orderDiscountTotal) + usedLineDiscount) / 100)
+                    ' line discount 50 gives (0.5 × 100 + 50) / 100 = 1.00. An order with a total
+                    ' price of 0 has no order discount share, as in SalesData.
+                    SalesSummary.TxnLineDiscount = (((returnLineitem.quantity / meadowOrderLineItem.quantity) * If(meadowOrder.totalPrice = 0, 0, meadowOrderLineItem.unitPrice / meadowOrder.totalPrice * orderDiscountTotal) + usedLineDiscount) / 100)
                     ' The adult/medical discount split follows isMedical even when the breakout
                     ' setting is off.
                     If meadowOrder.isMedical Then
@@ -205,11 +206,11 @@ Public Class MeadowData
                     Dim itemCost As Decimal = 0
                     If Not String.IsNullOrEmpty(meadowOrderLineItem.packageLineCost) Then
                         Decimal.TryParse(meadowOrderLineItem.packageLineCost, itemCost)
-                        ' packageLineCost is the whole line's cost and is used as is. The
-                        ' moving-average costs are per unit and are multiplied by quantity. A
-                        ' failed parse leaves itemCost at 0, and with none of the three set, COGS
-                        ' stays 0.
-                        SalesSummary.TxnLineCOGS = -itemCost
+                        ' packageLineCost is the whole line's cost, so the returned share of the
+                        ' line quantity is taken. The moving-average costs are per unit and are
+                        ' multiplied by quantity. A failed parse leaves itemCost at 0, and with
+                        ' none of the three set, COGS stays 0.
+                        SalesSummary.TxnLineCOGS = -itemCost * returnLineitem.quantity / meadowOrderLineItem.quantity
                     ElseIf Not String.IsNullOrEmpty(meadowOrderLineItem.productMovingAverageCostPerUnit) Then
                         Decimal.TryParse(meadowOrderLineItem.productMovingAverageCostPerUnit, itemCost)
                         SalesSummary.TxnLineCOGS = CDec(-returnLineitem.quantity) * itemCost
@@ -244,15 +245,21 @@ Public Class MeadowData
                         ' The payment summary takes isMedical directly, regardless of
                         ' BreakoutAdultMedical.
                         PaymentSummary.Medical = meadowOrder.isMedical
-                        PaymentSummary.Subtotal = returnsSummary.refundInitial / 100
-                        PaymentSummary.AmtPaid = returnsSummary.refundTotal / 100
-                        PaymentSummary.Credits = returnsSummary.creditsTotal / 100
-                        PaymentSummary.Adjustments = returnsSummary.adjustmentAmount / 100
-                        PaymentSummary.Loyalty = returnsSummary.loyaltyTotal / 100
+                        ' The refund, credits, adjustments, loyalty and taxes are the return's,
+                        ' not a line's, so they count with its first line only.
+                        Dim firstLine As Boolean = returnLineitem Is returnsSummary.lineItems(0)
+                        If firstLine Then
+                            PaymentSummary.Subtotal = returnsSummary.refundInitial / 100
+                            PaymentSummary.AmtPaid = returnsSummary.refundTotal / 100
+                            PaymentSummary.Credits = returnsSummary.creditsTotal / 100
+                            PaymentSummary.Adjustments = returnsSummary.adjustmentAmount / 100
+                            PaymentSummary.Loyalty = returnsSummary.loyaltyTotal / 100
+                        End If
                         PaymentSummary.OrderCOGS = SalesSummary.TxnLineCOGS
 
                         PaymentSummary.TaxList = New List(Of MeadowXref)
                         For Each taxItem In returnsSummary.taxes
+                            If Not firstLine Then Exit For
                             Dim meadowXrefItem = New MeadowXref
                             ' The key is description, rate, type and the included flag joined with
                             ' "-", where the flag is "True" or "False". It must equal a
@@ -710,12 +717,10 @@ Public Class MeadowData
                     detailItem = New PODetail
                     detailItem.POId = purchaseOrder.id
                     detailItem.TxnDate = lineItem.createdAt.ToLocalTime.AddHours(AppMethodHelper.adjustLocalTime).Date
-                    detailItem.ProductType = lineItem.product.primaryCategory.name
+                    detailItem.ProductType = If(lineItem.product.primaryCategory Is Nothing, "", lineItem.product.primaryCategory.name)
                     detailItem.SubtotalAmount = lineItem.subtotal / 100
-                    ' CInt rounds to the nearest whole number, with halves going to the even
-                    ' number. Example: 2.5 becomes 2, 3.5 becomes 4.
-                    detailItem.Units = CInt(lineItem.amount)
-                    detailItem.UnitsReceived = CInt(lineItem.amountReceived)
+                    detailItem.Units = lineItem.amount
+                    detailItem.UnitsReceived = lineItem.amountReceived
                     detailItem.ExciseTaxAmount = lineItem.caExciseTotal / 100
                     ' The cost per unit is rounded to whole cents before the division. Example:
                     ' 1234.6 becomes 1235, which gives 12.35.

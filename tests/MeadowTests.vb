@@ -31,10 +31,16 @@ Public Class MeadowTests
 
         ' Order 4 (01:00 on Dec 1) falls on Nov 30 with the 2-hour shift and order 5 is not fulfilled:
         ' neither counts. Order 3 (01:30 on Dec 3) falls on Dec 2 and, having no payment, is paid by a
-        ' "Missing Payment" of its total.
-        Assert.Equal({"12-01 Cash 79.46, Debit 44.01", "12-02 Cash -30.56, Missing Payment 33.01"},
+        ' "Missing Payment" of its total. Return 9's refund and taxes count once for its two lines,
+        ' and return 10 is of order 6, whose total price is 0.
+        Assert.Equal({"12-01 Cash 79.46, Debit 44.01", "12-02 Cash -47.64, Debit -1.00, Missing Payment 33.01 Excise -1.95"},
                      md.PaymentSummaryList.OrderBy(Function(p) p.TxnDate).
-                        Select(Function(p) $"{p.TxnDate:MM-dd} " & String.Join(", ", p.PaymentList.Select(Function(x) $"{x.MeadowValue} {x.Amount:0.00}"))))
+                        Select(Function(p) $"{p.TxnDate:MM-dd} " & String.Join(", ", p.PaymentList.Select(Function(x) $"{x.MeadowValue} {x.Amount:0.00}")) &
+                                           If(p.TxnDate.Value.Day = 2, $" Excise {p.TaxList(0).Amount:0.00}", "")))
+        ' Return 9 takes back one of the two Flower of order 1, so half its package line cost,
+        ' which order 3's Flower (9.20) offsets, and one Edibles at 6.25.
+        Assert.Equal({"Flower 0.00", "Edibles -6.25", "Vapes 0.00"},
+                     md.SalesSummaryList.Where(Function(s) s.TxnDate.Value.Day = 2).Select(Function(s) $"{s.ProductType} {s.TxnLineCOGS:0.00}"))
     End Sub
 
     <Fact>
@@ -45,9 +51,10 @@ Public Class MeadowTests
         md.PurchaseOrderData(entity, New Date(2026, 12, 2), New Date(2026, 12, 2))
 
         ' PO 7001 is due 01:00 on Dec 3, which the 2-hour shift puts on Dec 2; PO 7002 is due on Dec 3.
+        ' Its last line's product has no category.
         Dim po = Assert.Single(md.POList)
         Assert.Equal({"7001 MDW-1001 12-02 Green Valley Farms excise 40.50 ship 25.00 GVF-1182",
-                      "Flower 800.00 units 100 unit price 8.00", "Pre-Rolls 175.00 units 50 unit price 3.50"},
+                      "Flower 800.00 units 100 unit price 8.00", "Pre-Rolls 175.00 units 50 unit price 3.50", " 10.00 units 1 unit price 10.00"},
                      {$"{po.POId} {po.Alembic} {po.EstDeliveryDate:MM-dd} {po.Vendor} excise {po.ExciseTaxAmount:0.00} ship {po.ShipHandleAmount:0.00} {po.ExternalInvoice}"}.
                         Concat(po.PODetail.Select(Function(d) $"{d.ProductType} {d.SubtotalAmount:0.00} units {d.Units} unit price {d.UnitPrice:0.00}")))
     End Sub
@@ -160,14 +167,19 @@ Public Class MeadowTests
                 Order(2, At(1, 14), 4000, 3600, 4401, 400, {Line(21, "Vapes", 1, 4000, packageLineCost:="16.00")}, Taxes(540, 261), {Pay("Debit", 4401, 50)}),
                 Order(3, At(3, 1, 30), 3000, 2700, 3301, 0, {Line(31, "Flower", 1, 3000, 300, "9.20")}, Taxes(405, 196), {}),
                 Order(4, At(1, 1), 1000, 1000, 1000, 0, {Line(41, "Edibles", 1, 1000)}, {}, {Pay("Cash", 1000)}),
-                Order(5, At(2, 12), 1000, 1000, 1000, 0, {Line(51, "Edibles", 1, 1000)}, {}, {}, fulfilled:=False)},
+                Order(5, At(2, 12), 1000, 1000, 1000, 0, {Line(51, "Edibles", 1, 1000)}, {}, {}, fulfilled:=False),
+                Order(6, At(5, 10), 0, 0, 100, 0, {Line(61, "Vapes", 1, 0)}, {}, {Pay("Debit", 100)})},
             .returns = {New With {.id = 9, .orderId = 1, .createdAt = At(2, 11), .refundType = "PAYMENT", .paymentTypeName = "Cash",
-                                  .refundInitial = -2500, .refundTotal = -3056, .creditsTotal = 0, .adjustmentAmount = 0, .loyaltyTotal = 0,
-                                  .lineItems = {New With {.orderLineItemId = 11, .quantity = 1}}, .taxes = Taxes(-375, -181)}},
+                                  .refundInitial = -4000, .refundTotal = -4764, .creditsTotal = 0, .adjustmentAmount = 0, .loyaltyTotal = 0,
+                                  .lineItems = {New With {.orderLineItemId = 11, .quantity = 1}, New With {.orderLineItemId = 12, .quantity = 1}}, .taxes = Taxes(-600, -290)},
+                        New With {.id = 10, .orderId = 6, .createdAt = At(2, 12), .refundType = "PAYMENT", .paymentTypeName = "Debit",
+                                  .refundInitial = 0, .refundTotal = -100, .creditsTotal = 0, .adjustmentAmount = 0, .loyaltyTotal = 0,
+                                  .lineItems = {New With {.orderLineItemId = 61, .quantity = 1}}, .taxes = New Object() {}}},
             .purchaseOrders = {
                 New With {.id = 7001, .locationId = "MDW-1001", .createdAt = At(1, 9), .estimatedDeliveryDate = At(3, 1),
                           .vendor = New With {.name = "Green Valley Farms"}, .caExciseTotal = 4050, .shippingHandlingFee = 2500, .externalInvoiceNumber = "GVF-1182",
-                          .lineItems = {POLine("Flower", 60, 800, 0.3D), POLine("Pre-Rolls", 50, 350, 0.21D), POLine("Flower", 40, 800, 0.3D)}},
+                          .lineItems = {POLine("Flower", 60, 800, 0.3D), POLine("Pre-Rolls", 50, 350, 0.21D), POLine("Flower", 40, 800, 0.3D),
+                                        New With {.createdAt = At(1, 9), .product = New With {.id = 5}, .subtotal = 1000, .amount = 1, .amountReceived = 1, .costPerUnit = 1000}}},
                 New With {.id = 7002, .locationId = "MDW-1001", .createdAt = At(1, 9), .estimatedDeliveryDate = At(3, 12),
                           .vendor = New With {.name = "Sunset Edibles Co"}, .caExciseTotal = 1200, .shippingHandlingFee = 0, .externalInvoiceNumber = "SEC-0457",
                           .lineItems = {POLine("Edibles", 40, 500, 0.3D)}}}}

@@ -76,7 +76,7 @@ Public Class PostingTests
         Assert.Equal({"Payment Offset 30.56", "Cash -30.56"}, memo.LineItemList.Select(Function(l) $"{l.ItemOrGroupRef.FullName} {l.CreditMemoNonGroup.Rate.Rate:0.00}"))
         Dim cogs = InFile(New JournalEntryQuery)
         Assert.Equal({"Sales COGS Credit Cost of Goods Sold 40.65 Main Street", "Sales COGS Debit Inventory Asset 40.65 Main Street",
-                      "Sales COGS Credit Inventory Asset 10.40 Main Street", "Sales COGS Debit Cost of Goods Sold 10.40 Main Street"},
+                      "Sales COGS Credit Inventory Asset 1.20 Main Street", "Sales COGS Debit Cost of Goods Sold 1.20 Main Street"},
                      cogs.SelectMany(Function(j) j.DebitCreditList.Select(Function(l) $"{j.RefNumber} {l.LineType} {l.AccountRef.FullName} {l.Amount:0.00} {l.ClassRef.FullName}")))
         Assert.Equal(day2, StoredEntity.ReceiptLastProcessed)
 
