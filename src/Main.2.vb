@@ -141,6 +141,7 @@ Partial Public Class Main
         If cbCutoffDate.Checked And dtCutoffDate.Value.Date <= entity.ReceiptLastProcessed Then
             MessageBox.Show("Cutoff Date is on or before the last processed Date (" + entity.ReceiptLastProcessed.ToShortDateString + ")")
             dbErrMessage = "Cutoff Date is on before the last processed Date (" + entity.ReceiptLastProcessed.ToShortDateString + ")"
+            If qbconn IsNot Nothing Then qbconn.Close()
             NormalCursor()
             Exit Sub
         End If

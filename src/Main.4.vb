@@ -918,14 +918,14 @@ Partial Public Class Main
                                                                     CommonMethod.LogEntry(logErrorFile, "Inventory Asset and COGS Account settings entry for '" & itm.ProductType & "' is missing.", True)
                                                                     CommonMethod.LogEntry(logErrorFile, "  COGS Journal entry is not created.", True)
 
-                                                                    MessageBox.Show("Inventory Asset and COGS Account settings entry for '" & itm.ProductType & "' is missing. " & "Sales COGS Journal entry is not added", "Product Error", MessageBoxButtons.OK)
+                                                                    If Not hideGUI Then MessageBox.Show("Inventory Asset and COGS Account settings entry for '" & itm.ProductType & "' is missing. " & "Sales COGS Journal entry is not added", "Product Error", MessageBoxButtons.OK)
                                                                 Else
                                                                     CommonMethod.LogEntry(logFile, "Multiple Inventory Asset and COGS Account settings entries for '" & itm.ProductType & "'.", False)
                                                                     CommonMethod.LogEntry(logFile, "  COGS Journal entry is not created.", False)
                                                                     CommonMethod.LogEntry(logErrorFile, "Multiple Inventory Asset and COGS Account settings entries for '" & itm.ProductType & "'.", True)
                                                                     CommonMethod.LogEntry(logErrorFile, "  COGS Journal entry is not created.", True)
 
-                                                                    MessageBox.Show("Multiple Inventory Asset and COGS Account settings entries for '" & itm.ProductType & "'. " & "Sales COGS Journal entry is not added", "Product Error", MessageBoxButtons.OK)
+                                                                    If Not hideGUI Then MessageBox.Show("Multiple Inventory Asset and COGS Account settings entries for '" & itm.ProductType & "'. " & "Sales COGS Journal entry is not added", "Product Error", MessageBoxButtons.OK)
                                                                 End If
 
                                                                 msg = "COGS Journal entry is not created"

@@ -119,6 +119,7 @@ Partial Public Class Main
 
                         ' Bill state is reset at the start of every day, and the day's pending
                         ' bill is written before the day ends, so a bill never spans two days.
+                        lastMeadowvendor = ""
                         newQBBill = Nothing
                         newQBBillExpenseLine = Nothing
                         newBillExpenseLineList = New List(Of BillExpenseLine)
@@ -409,9 +410,10 @@ Partial Public Class Main
                                                 compareClass = entity.QBClassID
 
                                                 If Not String.IsNullOrEmpty(newBillRef) Then
-                                                    ' If the query throws, the exception is discarded
-                                                    ' and isBillExist stays False. The bill is then
-                                                    ' created as though none existed.
+                                                    ' If the query throws, it is not known whether the
+                                                    ' bill exists: the error is logged and both flags are
+                                                    ' cleared, so the bill is not added and the day is
+                                                    ' not recorded.
                                                     Try
                                                         Dim lstBills As List(Of Bill) = tmpQBbill.QueryList(qbconn, qbResponse)
                                                         If lstBills.Count > 0 Then
@@ -435,7 +437,10 @@ Partial Public Class Main
                                                             Next
                                                         End If
                                                     Catch exbill As Exception
-
+                                                        LogEntry(logFile, "Bill is not created: Exception error checking for an existing QuickBooks Bill for Vendor " & lastQBVendor & ", Bill Ref " & newBillRef & ": " & exbill.Message, False)
+                                                        LogEntry(logErrorFile, "Bill is not created: Exception error checking for an existing QuickBooks Bill for Vendor " & lastQBVendor & ", Bill Ref " & newBillRef & ": " & exbill.Message, True)
+                                                        newQBBillCreated = False
+                                                        newQBBillCanBeCreated = False
                                                     End Try
 
                                                     ' The header is built only when no matching bill

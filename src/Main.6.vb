@@ -66,8 +66,8 @@ Partial Public Class Main
 
                 If bill.LineItemList.Count > 0 Or bill.LineExpenseList.Count > 0 Then
                     bill.Add(qbconn, qbResponse)
-                    ' An SDK error is only logged. allBillsCreated and validBillItems keep their
-                    ' current values, unlike the vendor and exception paths.
+                    ' An SDK error is logged and clears both flags, as the vendor and exception
+                    ' paths do.
                     If qbResponse.isValidResponse Then
                         someBillsCreated = True
                         CommonMethod.LogEntry(logFile, "Bill created: Vendor " & bill.VendorRef.FullName & ", Bill Ref " & bill.RefNumber & " on " & nextBillProcessDate.ToShortDateString(), False)
@@ -77,6 +77,8 @@ Partial Public Class Main
 
                         CommonMethod.LogEntry(logErrorFile, "Bill not added: QuickBooks SDK error while processing Bill Ref " & bill.RefNumber & "for  Vendor " & bill.VendorRef.FullName & " on " & nextBillProcessDate.ToShortDateString(), True)
                         CommonMethod.LogEntry(logErrorFile, "Error Code: " & qbResponse.StatusCode.ToString & ", Message: " & qbResponse.StatusMessage, True)
+                        allBillsCreated = False
+                        validBillItems = False
                     End If
                 Else
                     CommonMethod.LogEntry(logFile, "Vendor " & bill.VendorRef.FullName & ", bill " & bill.RefNumber & " on " & nextBillProcessDate.ToShortDateString & " is not added in QuickBooks. The adjusted Bill Amount Is $0.00", False)

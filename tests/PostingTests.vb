@@ -114,8 +114,28 @@ Public Class PostingTests
     End Sub
 
     <Fact>
+    Public Sub DetailedCOGSOfACategoryMappedTwiceIsNotPostedAndAHiddenRunOnlyLogsIt()
+        EditSettings(Sub(e)
+                         e.DetailSalesCOGS = True
+                         e.ProductXref.Add(New ProductXref With {.MeadowValue = "Flower", .QBItemListID = "8000000B-1609459200"})
+                     End Sub)
+        Assert.Empty(Run(OpenMain(), "btnProcessReceipts_Click"))
+
+        Assert.Empty(InFile(New JournalEntryQuery))
+        Assert.Contains("Multiple Inventory Asset and COGS Account settings entries for 'Flower'.", File.ReadAllText(AppMethodHelper.logErrorFile))
+    End Sub
+
+    <Fact>
     Public Sub BillsUseTheVendorMapAndAddAnUnknownVendor()
+        ' QuickBooks refuses a bill with an unknown AP account: the day stays unprocessed.
+        EditSettings(Sub(e) e.QBBillAPAccountID = "80000099-1609459200")
         Dim mainForm = OpenMain()
+        Assert.Empty(Run(mainForm, "btnProcessBills_Click"))
+        Assert.Empty(InFile(New BillQuery))
+        Assert.Equal(day1.AddDays(-1), StoredEntity.BillLastProcessed)
+
+        EditSettings(Sub(e) e.QBBillAPAccountID = "80000003-1609459200")
+        SelectLocation(mainForm)
         Assert.Empty(Run(mainForm, "btnProcessBills_Click"))
 
         ' Day 1: PO 7001 of Green Valley Farms, mapped to Green Farms. Day 2: Sunset Edibles Co is
