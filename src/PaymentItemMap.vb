@@ -54,7 +54,7 @@ Public Class PaymentItemMap
         Try
             ' The end date is the start plus the number of days, both cut to midnight. With a
             ' start of today - 30 and 30 days, the end is today.
-            Dim allOrders As List(Of MeadowAPIHelper.MeadowAPI.Orders.Order) = AppMethodHelper.MeadowAPI.GetOrders(dtStartDate.Value.Date, dtStartDate.Value.AddDays(CInt(txtDaysForward.Text)).Date, 0, AppMethodHelper.adjustLocalTime)
+            Dim allOrders As List(Of MeadowAPIHelper.MeadowAPI.Orders.Order) = AppMethodHelper.MeadowAPI.GetOrders(dtStartDate.Value.Date, dtStartDate.Value.AddDays(Val(txtDaysForward.Text)).Date, 0, AppMethodHelper.adjustLocalTime)
 
             searchText = ""
             For Each order As MeadowAPIHelper.MeadowAPI.Orders.Order In allOrders
@@ -319,6 +319,9 @@ Public Class PaymentItemMap
             ' Owner drawing is required for DrawItem to fire, and DrawItem is where the tooltip is
             ' shown.
             cb.DrawMode = DrawMode.OwnerDrawFixed
+            ' The grid reuses its editing combo, so the handlers are removed before they are added.
+            RemoveHandler cb.DrawItem, AddressOf Cb_DrawItem
+            RemoveHandler cb.DropDownClosed, AddressOf Cb_DropDownClosed
             AddHandler cb.DrawItem, AddressOf Cb_DrawItem
             AddHandler cb.DropDownClosed, AddressOf Cb_DropDownClosed
 

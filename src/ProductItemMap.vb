@@ -71,28 +71,22 @@ Public Class ProductItemMap
             NotSelectedAccount.FullName = "<Not Selected>"
 
             'Duplicate check
-            If parentAppSettings.qbNonInventoryItemList.Count <> 1 Then
-                ' These lists belong to the shared settings object and keep this form's changes
-                ' after it closes. The placeholder is only inserted when the list does not already
-                ' start with it, so each opening does not add another.
-                If parentAppSettings.qbNonInventoryItemList(0).FullName <> NotSelectedProduct.FullName Then
-                    parentAppSettings.qbNonInventoryItemList.Sort(Function(x, y) x.FullName.CompareTo(y.FullName))      'Sort (ascending) by FullName
-                    parentAppSettings.qbNonInventoryItemList.Insert(0, NotSelectedProduct)           'make not selected the first one in the list
-                End If
+            ' These lists belong to the shared settings object and keep this form's changes after it
+            ' closes. The placeholder is only inserted when the list does not already start with it,
+            ' so each opening does not add another.
+            If parentAppSettings.qbNonInventoryItemList.Count = 0 OrElse parentAppSettings.qbNonInventoryItemList(0).FullName <> NotSelectedProduct.FullName Then
+                parentAppSettings.qbNonInventoryItemList.Sort(Function(x, y) x.FullName.CompareTo(y.FullName))      'Sort (ascending) by FullName
+                parentAppSettings.qbNonInventoryItemList.Insert(0, NotSelectedProduct)           'make not selected the first one in the list
             End If
             'Duplicate check
-            If parentAppSettings.qbInvAssetAccountList.Count <> 1 Then
-                If parentAppSettings.qbInvAssetAccountList(0).FullName <> NotSelectedAccount.FullName Then
-                    parentAppSettings.qbInvAssetAccountList.Sort(Function(x, y) x.FullName.CompareTo(y.FullName))      'Sort (ascending) by FullName
-                    parentAppSettings.qbInvAssetAccountList.Insert(0, NotSelectedAccount)           'make not selected the first one in the list
-                End If
+            If parentAppSettings.qbInvAssetAccountList.Count = 0 OrElse parentAppSettings.qbInvAssetAccountList(0).FullName <> NotSelectedAccount.FullName Then
+                parentAppSettings.qbInvAssetAccountList.Sort(Function(x, y) x.FullName.CompareTo(y.FullName))      'Sort (ascending) by FullName
+                parentAppSettings.qbInvAssetAccountList.Insert(0, NotSelectedAccount)           'make not selected the first one in the list
             End If
             'Duplicate check
-            If parentAppSettings.qbCOGSAccountList.Count <> 1 Then
-                If parentAppSettings.qbCOGSAccountList(0).FullName <> NotSelectedAccount.FullName Then
-                    parentAppSettings.qbCOGSAccountList.Sort(Function(x, y) x.FullName.CompareTo(y.FullName))       'Sort (ascending) by FullName
-                    parentAppSettings.qbCOGSAccountList.Insert(0, NotSelectedAccount)
-                End If
+            If parentAppSettings.qbCOGSAccountList.Count = 0 OrElse parentAppSettings.qbCOGSAccountList(0).FullName <> NotSelectedAccount.FullName Then
+                parentAppSettings.qbCOGSAccountList.Sort(Function(x, y) x.FullName.CompareTo(y.FullName))       'Sort (ascending) by FullName
+                parentAppSettings.qbCOGSAccountList.Insert(0, NotSelectedAccount)
             End If
 
             meadowProductXRefList = New List(Of AppClassHelper.ProductXref)
@@ -195,6 +189,9 @@ Public Class ProductItemMap
             ' Owner drawing lets Cb_DrawItem show a tooltip for the highlighted entry.
             If combo IsNot Nothing Then e.CellStyle.Font = New Font(DefaultFont, FontStyle.Regular)
             combo.DrawMode = DrawMode.OwnerDrawFixed
+            ' The grid reuses its editing combo, so the handlers are removed before they are added.
+            RemoveHandler combo.DrawItem, AddressOf Cb_DrawItem
+            RemoveHandler combo.DropDownClosed, AddressOf Cb_DropDownClosed
             AddHandler combo.DrawItem, AddressOf Cb_DrawItem
             AddHandler combo.DropDownClosed, AddressOf Cb_DropDownClosed
         End If
@@ -215,6 +212,8 @@ Public Class ProductItemMap
             ElseIf itm.GetType.UnderlyingSystemType.Name = "Account" Then
                 hint = itm.FullName
             ElseIf itm.GetType.UnderlyingSystemType.Name = "ItemOtherCharge" Then
+                hint = itm.FullName
+            ElseIf itm.GetType.UnderlyingSystemType.Name = "ItemNonInventory" Then
                 hint = itm.FullName
             Else
                 hint = "List Type not defined"

@@ -53,7 +53,7 @@ Public Class TaxItemMap
         Try
             'Load and build Tax list.
             'Get the list of Taxes from the API
-            Dim MeadowList = AppMethodHelper.MeadowAPI.GetOrders(dtStartDate.Value.Date, dtStartDate.Value.AddDays(CInt(txtDaysForward.Text)).Date, 0, AppMethodHelper.adjustLocalTime)
+            Dim MeadowList = AppMethodHelper.MeadowAPI.GetOrders(dtStartDate.Value.Date, dtStartDate.Value.AddDays(Val(txtDaysForward.Text)).Date, 0, AppMethodHelper.adjustLocalTime)
             Dim itemString As String = ""
             For Each order In MeadowList
                 For Each tax In order.taxes
@@ -184,9 +184,8 @@ Public Class TaxItemMap
         taxItemPlaceholder.ListID = ""
         taxItemPlaceholder.Name = "<Not Selected>"
         ' The sales tax item list is kept in the shared settings, so it is checked to avoid
-        ' inserting a second placeholder. A list with exactly one item gets no placeholder and is
-        ' not sorted.
-        If parentAppSettings.qbSalesTaxItemList.Count = 1 OrElse parentAppSettings.qbSalesTaxItemList(0).Name = taxItemPlaceholder.Name Then
+        ' inserting a second placeholder.
+        If parentAppSettings.qbSalesTaxItemList.Count > 0 AndAlso parentAppSettings.qbSalesTaxItemList(0).Name = taxItemPlaceholder.Name Then
             'do nothing as it already has a placeholder value.
         Else
             ' Sorts before inserting so the placeholder stays at index 0.
@@ -267,7 +266,10 @@ Public Class TaxItemMap
 
             ' Make it Owner Drawn
             cb.DrawMode = DrawMode.OwnerDrawFixed
-            ' Add event handlers to draw and close the ComboBox
+            ' Add event handlers to draw and close the ComboBox. The grid reuses its editing combo,
+            ' so they are removed first.
+            RemoveHandler cb.DrawItem, New DrawItemEventHandler(AddressOf Cb_DrawItem)
+            RemoveHandler cb.DropDownClosed, New EventHandler(AddressOf Cb_DropDownClosed)
             AddHandler cb.DrawItem, New DrawItemEventHandler(AddressOf Cb_DrawItem)
             AddHandler cb.DropDownClosed, New EventHandler(AddressOf Cb_DropDownClosed)
         End If
@@ -360,20 +362,20 @@ Public Class TaxItemMap
                     qbTaxitem = row.Cells(qbTaxItemIdx).Value.ToString.Trim.ToUpper
                 End If
 
-                ' The first row with a blank Meadow tax or a blank QB item ends the scan, so rows
-                ' after it are not checked for blanks or duplicates.
+                ' The first row with a blank Meadow tax ends the scan. A row with a blank QB item
+                ' is still checked for duplicates, and so are the rows after it.
                 If (String.IsNullOrEmpty(meadowItem) Or String.IsNullOrEmpty(qbTaxitem)) Then
                     If String.IsNullOrEmpty(meadowItem) Then
                         MessageBox.Show("The Meadow Tax Item cannot be blank")
                         dgvTaxItemMap.CurrentCell = dgvTaxItemMap.Rows(rowIdx).Cells(meadowTaxItemIdx)
                         dgvTaxItemMap.BeginEdit(True)
                         result = False
+                        Exit For
                     Else
                         ' A blank QB item is not an error by itself; it only raises the
                         ' confirmation prompt after the loop.
                         markedAsNone = False
                     End If
-                    Exit For
                 End If
 
                 'Now we need to check the stuff that is not null for duplicates

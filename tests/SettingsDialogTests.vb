@@ -272,13 +272,13 @@ Public Class SettingsDialogTests
         Assert.True(form.cmbDiscountItem.Visible)
         Assert.Equal(New Date(2026, 11, 30), form.dtReceiptLastProcessed.Value)
 
-        ' Map Products shows the mapped item by name, in the cell and in its editor; picking
-        ' "<Not Selected>" stores its empty ListID, and Update refuses the row, leaving the form open
-        ' and the map as stored.
+        ' Map Products shows the mapped account by name, in the cell and in its editor; picking
+        ' "<Not Selected>", offered with the company's single asset account, stores its empty
+        ' ListID, and Update refuses the row, leaving the form open and the map as stored.
         Dim shownNames As Object() = Nothing, storedValue As Object = Nothing, boxes As List(Of String) = Nothing, stayedOpen As Boolean
         TestSupport.HandleForms(Of ProductItemMap)(Sub() ClickLink(form.lnkMapProducts),
             Sub(map)
-                Dim itemCell As DataGridViewCell = map.dgvProductMap.Rows(0).Cells(1)
+                Dim itemCell As DataGridViewCell = map.dgvProductMap.Rows(0).Cells(2)
                 map.dgvProductMap.CurrentCell = itemCell
                 map.dgvProductMap.BeginEdit(True)
                 Dim editor As ComboBox = map.dgvProductMap.EditingControl
@@ -290,9 +290,9 @@ Public Class SettingsDialogTests
                 stayedOpen = map.Visible
                 map.btnExit.PerformClick()
             End Sub)
-        Assert.Equal({"Flower", "Flower", "", "QuickBooks Item, Inventory Asset, and Cost of Goods Sold accounts must be selected"}, {shownNames(0), shownNames(1), storedValue, boxes.Single})
+        Assert.Equal({"1300 · Inventory Asset", "1300 · Inventory Asset", "", "QuickBooks Item, Inventory Asset, and Cost of Goods Sold accounts must be selected"}, {shownNames(0), shownNames(1), storedValue, boxes.Single})
         Assert.True(stayedOpen)
-        Assert.Equal(FlowerID, form.currentEntity.ProductXref.Single.QBItemListID)
+        Assert.Equal(InvAssetID, form.currentEntity.ProductXref.Single.QBInventoryAssetListID)
 
         ' Reset puts back a changed field; Update stores a change under the same Id.
         form.txtEntityName.Text = "Elm Street"
