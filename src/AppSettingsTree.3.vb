@@ -64,9 +64,9 @@ Partial Public Class AppSettingsTree
                     ' initializing stays True from here until after the connection attempt. That
                     ' covers every selection change made by this branch.
                     initializing = True
-                    ' Only a stored index above 0 is restored. An index of 0 or below leaves the
-                    ' list unselected.
-                    If lbQBFileInfoLastIndex > 0 Then
+                    ' A stored index of 0 or above is restored. An index below 0 leaves the list
+                    ' unselected.
+                    If lbQBFileInfoLastIndex >= 0 Then
                         lbQBFiles.SelectedIndex = lbQBFileInfoLastIndex
                     Else
                         lbQBFiles.SelectedIndex = -1
@@ -295,12 +295,12 @@ Partial Public Class AppSettingsTree
                     currentEntity.ExciseInCOGS = cbExciseInCOGS.Checked
                     currentEntity.DebitRoundUp = cbDebitRoundUp.Checked
 
-                    ' Only an empty box maps to 0. Any other text goes through CInt, so "5" gives
-                    ' 5 and "2.5" gives 2 by banker's rounding.
+                    ' An empty or non-numeric box maps to 0. A number goes through CInt, so "5"
+                    ' gives 5 and "2.5" gives 2 by banker's rounding.
                     If String.IsNullOrEmpty(txtDebitRoundUpInterval.Text) Then
                         currentEntity.DebitRoundUpInterval = 0
                     Else
-                        currentEntity.DebitRoundUpInterval = CInt(txtDebitRoundUpInterval.Text)
+                        currentEntity.DebitRoundUpInterval = CInt(Val(txtDebitRoundUpInterval.Text))
                     End If
                     'QB Info
 
@@ -400,7 +400,7 @@ Partial Public Class AppSettingsTree
                         If String.IsNullOrEmpty(txtDebitRoundUpInterval.Text) Then
                             initialEntity.DebitRoundUpInterval = 0
                         Else
-                            initialEntity.DebitRoundUpInterval = CInt(txtDebitRoundUpInterval.Text)
+                            initialEntity.DebitRoundUpInterval = CInt(Val(txtDebitRoundUpInterval.Text))
                         End If
                         'QB Info
 

@@ -23,18 +23,17 @@ Partial Public Class AppSettingsTree
                 If result = Windows.Forms.DialogResult.OK Then
                     defaultSharedFolderPath = folderDlg.SelectedPath
                 Else
-                    ' Cancelling the dialog clears txtSharedFolder, because the assignment below
-                    ' always runs.
-                    defaultSharedFolderPath = ""
+                    ' Cancelling the dialog keeps the folder that txtSharedFolder holds.
+                    defaultSharedFolderPath = txtSharedFolder.Text
                 End If
 
                 txtSharedFolder.Text = defaultSharedFolderPath
             Catch ex As AccessViolationException
-                ' The rethrown exception carries the stack trace as its message, so the message
-                ' box below shows that text.
-                Throw New Exception(ex.StackTrace.ToString)
+                ' The rethrown exception carries the message and the stack trace as its message,
+                ' so the message box below shows that text.
+                Throw New Exception(ex.Message & vbLf & vbLf & ex.StackTrace.ToString)
             Catch ex As Exception
-                Throw New Exception(ex.StackTrace.ToString)
+                Throw New Exception(ex.Message & vbLf & vbLf & ex.StackTrace.ToString)
             End Try
 
         Catch ex As Exception

@@ -222,12 +222,12 @@ Partial Public Class AppSettingsTree
         o.QBClassID = Me.cmbQBClass.SelectedValue
 
         o.DebitRoundUp = Me.cbDebitRoundUp.Checked
-        ' Empty text gives an interval of 0. Text with only spaces, or text that is not numeric,
-        ' makes CInt throw. CInt rounds fractions to the nearest even number, so "2.5" becomes 2.
+        ' Empty or non-numeric text gives an interval of 0. CInt rounds fractions to the nearest
+        ' even number, so "2.5" becomes 2.
         If String.IsNullOrEmpty(txtDebitRoundUpInterval.Text) Then
             o.DebitRoundUpInterval = 0
         Else
-            o.DebitRoundUpInterval = CInt(txtDebitRoundUpInterval.Text)
+            o.DebitRoundUpInterval = CInt(Val(txtDebitRoundUpInterval.Text))
         End If
 
         o.ShowDiscount = Me.cbShowDiscount.Checked

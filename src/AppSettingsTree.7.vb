@@ -416,6 +416,8 @@ Partial Public Class AppSettingsTree
             ResetQBFilesListbox()
             ClearQBInfoFields()
             btnDelete.Enabled = False
+            ' The deleted entry's index is not restored on the next visit.
+            lbQBFileInfoLastIndex = -1
         End If
 
     End Sub
@@ -552,6 +554,7 @@ Partial Public Class AppSettingsTree
         e.DrawBackground()
         Dim br As New SolidBrush(e.ForeColor)
         e.Graphics.DrawString(str, e.Font, br, e.Bounds)
+        br.Dispose()
         ' The tooltip follows the item being drawn for 2000 ms. DropDownClosed hides it sooner.
         ToolTip1.Show(str, cmb, 2000)
 

@@ -141,6 +141,9 @@ Public Class SettingsDialogTests
         StartAndSetUp(
             Sub()
                 SelectNode("General")
+                ' Cancelling Browse keeps the shared folder.
+                TestSupport.HandleForms(Of Form)(Sub() form.btnBrowseSharedFolder.PerformClick(), Sub(browser) browser.DialogResult = DialogResult.Cancel)
+                Assert.Equal(folder, form.txtSharedFolder.Text)
                 form.txtLogRetention.Text = "abc"
                 Assert.Contains("Log Retention Days must be a positive integer.", TestSupport.CloseMessageBoxes(Sub() form.btnSave.PerformClick()).Single)
                 Assert.False(File.Exists(Path.Combine(folder, "Meadow2QBD.XML")))
