@@ -333,6 +333,7 @@ Module AppMethodHelper
 			Try
 				Dim objRequest As Net.WebRequest = Net.WebRequest.Create(URL)
 				Dim objResponse As Net.WebResponse = objRequest.GetResponse()
+				objResponse.Close()
 			Catch ex As Exception
 				Available = False
 			End Try

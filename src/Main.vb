@@ -137,7 +137,7 @@ Partial Public Class Main
             Next
 
             ' The adjustment comes from the designer-set text box. Non-numeric text makes CInt
-            ' throw, and the Catch at the end closes the form.
+            ' throw, and the Catch at the end reports it and closes the form.
             adjustLocalTime = CInt(txtAdjustTime.Text.Trim)
 
             Call EstablishFoldersAndFiles()
@@ -310,6 +310,9 @@ Partial Public Class Main
             ResetForm()
 
         Catch ex As Exception
+            ' The failure is logged once the log files are set, and shown unless hidden.
+            If Not String.IsNullOrEmpty(logErrorFile) Then LogEntry(logErrorFile, "Exception while starting: " & ex.Message, True)
+            If Not hideGUI Then MessageBox.Show("Error starting the program:" & vbLf & vbLf & ex.Message, "Start Error", MessageBoxButtons.OK)
             Close()
 
         End Try

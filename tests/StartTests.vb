@@ -7,7 +7,7 @@ Public Class StartTests
 
     <Fact>
     Public Sub LicenceRefusalIsLoggedAndClosesTheProgram()
-        TestSupport.SetModuleState()
+        Dim folder As String = TestSupport.SetModuleState()
         Global.Meadow2QBD.My.MySettings.Default.ACSIUserName = "user"
         Global.Meadow2QBD.My.MySettings.Default.ACSIEncryptedPassword = "password"
 
@@ -25,6 +25,14 @@ Public Class StartTests
         TestSupport.SetPrivate(hiddenMain, "hideGUI", True)
         Assert.Empty(TestSupport.CloseMessageBoxes(Sub() hiddenMain.Show()))
         Assert.True(hiddenMain.IsDisposed)
+
+        ' A start that fails, here on an unreadable settings file, is logged as well.
+        File.WriteAllText(Path.Combine(folder, "Meadow2QBD.XML"), "not settings")
+        Dim failedMain As New Main
+        TestSupport.SetPrivate(failedMain, "hideGUI", True)
+        Assert.Empty(TestSupport.CloseMessageBoxes(Sub() failedMain.Show()))
+        Assert.True(failedMain.IsDisposed)
+        Assert.Contains("ERROR  Exception while starting: ", File.ReadAllText(AppMethodHelper.logErrorFile))
     End Sub
 
     <Fact>
