@@ -636,7 +636,7 @@ Public Class CommonClass
 			Set(value As DataGridViewCell)
 				' Ensure that the cell used for the template is a CalendarCell.
 				If value IsNot Nothing AndAlso
-					Not value.[GetType]().IsAssignableFrom(GetType(CalendarCell)) Then
+					Not GetType(CalendarCell).IsAssignableFrom(value.[GetType]()) Then
 					Throw New InvalidCastException("Must be a CalendarCell")
 				End If
 				MyBase.CellTemplate = value

@@ -106,6 +106,8 @@ Public Class DeleteTransactions
                         lblQBFileStatus.Refresh()
 
                         Dim openDoNotCloseWindowsFlag As Boolean = True
+                        ' The connection to a previously selected location's file is closed first.
+                        If qbconn IsNot Nothing Then qbconn.Close()
                         qbconn = New QBConnection
                         connInfo.UseCurrentOpenQBFile = useCurrentOpenQBFile
                         connInfo.QbFileAndPath = cmbSelectLocation.SelectedItem.QBFullFileName
@@ -154,6 +156,8 @@ Public Class DeleteTransactions
                         If (qbPreferences.AccountingPreferences.ClosingDate.HasValue) Then
                             bookCloseDate = qbPreferences.AccountingPreferences.ClosingDate.Value.Date
                         End If
+                        ' A start date already in the closed period is moved out of it as well.
+                        dtStartDelete_ValueChanged(dtStartDelete, EventArgs.Empty)
                     End If
 
                 Catch ex As Exception
@@ -333,6 +337,8 @@ Public Class DeleteTransactions
 
         Catch ex As Exception
             SalesReceiptsInQB = New List(Of SalesReceipt)
+            LogEntry(logErrorFile, "Exception error reading Sales Receipts: " & ex.Message, True)
+            MessageBox.Show("Exception error reading Sales Receipts. Nothing is deleted." & vbLf & vbLf & ex.Message, "Exception Error", MessageBoxButtons.OK)
         End Try
         If (SalesReceiptsInQB.Count > 0) Then
             Try
@@ -434,6 +440,8 @@ Public Class DeleteTransactions
             End If
         Catch ex As Exception
             JournalEntriesInQB = New List(Of JournalEntry)
+            LogEntry(logErrorFile, "Exception error reading " & txnType & " Journal Entries: " & ex.Message, True)
+            MessageBox.Show("Exception error reading " & txnType & " Journal Entries. Nothing is deleted." & vbLf & vbLf & ex.Message, "Exception Error", MessageBoxButtons.OK)
         End Try
 
         If (JournalEntriesInQB.Count > 0) Then

@@ -215,11 +215,14 @@ Public Class PostingTests
         Run(OpenMain(), "btnProcessReceipts_Click")
         Dim form As New DeleteTransactions
         form.LoadSettings()
-        Assert.Empty(TestSupport.CloseMessageBoxes(Sub() form.cmbSelectLocation.SelectedIndex = 1))
 
-        ' The sample file's books are closed through 12/31/2020.
-        Assert.Equal({"Start Date is in a closed period. Setting the date outside of the closed period date."},
-                     TestSupport.CloseMessageBoxes(Sub() form.dtStartDelete.Value = New Date(2020, 12, 15)))
+        ' The sample file's books are closed through 12/31/2020: a start date in that period is
+        ' moved out of it, whether it was chosen before the location or after.
+        Const closedPeriodBox As String = "Start Date is in a closed period. Setting the date outside of the closed period date."
+        form.dtStartDelete.Value = New Date(2020, 12, 15)
+        Assert.Equal({closedPeriodBox}, TestSupport.CloseMessageBoxes(Sub() form.cmbSelectLocation.SelectedIndex = 1))
+        Assert.Equal(New Date(2021, 1, 1), form.dtStartDelete.Value.Date)
+        Assert.Equal({closedPeriodBox}, TestSupport.CloseMessageBoxes(Sub() form.dtStartDelete.Value = New Date(2020, 12, 15)))
         Assert.Equal(New Date(2021, 1, 1), form.dtStartDelete.Value.Date)
 
         form.dtStartDelete.Value = day1
