@@ -53,7 +53,7 @@ Public Class PaymentItemMap
         'get the items from Meadow
         Try
             ' The end date is the start plus the number of days, both cut to midnight. With a
-            ' start of today - 30 and 30 days, the end is today.
+            ' start of today - 30 and 30 days, the end is today. A blank box counts as 0 days.
             Dim allOrders As List(Of MeadowAPIHelper.MeadowAPI.Orders.Order) = AppMethodHelper.MeadowAPI.GetOrders(dtStartDate.Value.Date, dtStartDate.Value.AddDays(Val(txtDaysForward.Text)).Date, 0, AppMethodHelper.adjustLocalTime)
 
             searchText = ""

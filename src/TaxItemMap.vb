@@ -52,7 +52,7 @@ Public Class TaxItemMap
 
         Try
             'Load and build Tax list.
-            'Get the list of Taxes from the API
+            'Get the list of Taxes from the API. A blank days box counts as 0 days.
             Dim MeadowList = AppMethodHelper.MeadowAPI.GetOrders(dtStartDate.Value.Date, dtStartDate.Value.AddDays(Val(txtDaysForward.Text)).Date, 0, AppMethodHelper.adjustLocalTime)
             Dim itemString As String = ""
             For Each order In MeadowList
