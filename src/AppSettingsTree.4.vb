@@ -79,9 +79,10 @@ Partial Public Class AppSettingsTree
             Dim newAppSettings As New AppClassHelper.AppSettings 'create new settings
 
             'change appFolder in MySetting if changed
+            Dim previousAppFolder As String = AppMethodHelper.appFolder
             My.Settings.CommonDataFolder = txtSharedFolder.Text.Trim
             ' The folder is persisted and appFolder is switched before the XML save. If that save
-            ' fails, the new folder stays in effect anyway.
+            ' fails, the Catch below puts the previous folder and its settings back.
             My.Settings.Save()
             AppMethodHelper.appFolder = My.Settings.CommonDataFolder
 
@@ -129,6 +130,10 @@ Partial Public Class AppSettingsTree
                 ' still appears.
                 dataChanged = False
             Catch ex As Exception
+                My.Settings.CommonDataFolder = previousAppFolder
+                My.Settings.Save()
+                AppMethodHelper.appFolder = previousAppFolder
+                AppMethodHelper.appSettings = New AppClassHelper.AppSettings(previousAppFolder)
                 MessageBox.Show("Error saving the updated Settings data", "Settings File Save Error", MessageBoxButtons.OK)
             End Try
             ' This runs whether or not the save succeeded.
