@@ -3,7 +3,7 @@ Imports AppClassHelper
 Imports Newtonsoft.Json
 
 ''' <summary>
-''' Issue 5: the Meadow client (MeadowAPIHelper.MeadowAPI) against the Meadow API stand-in, driven
+''' The Meadow client (MeadowAPIHelper.MeadowAPI) against the Meadow API stand-in, driven
 ''' through MeadowData as SalesReceipts and Bills call it, and through the settings form's
 ''' Test Meadow Connection button. Times are local times shifted by adjustLocalTime -2 hours.
 ''' </summary>

@@ -4,8 +4,8 @@ Imports Newtonsoft.Json
 Imports QBSDKHelperV2.QBSDKHelper
 
 ''' <summary>
-''' Issue 6: the main form's posting jobs (J3 receipts, J4 bills, J5 process selected, with J2's
-''' single date and cutoff date) and the Delete Transactions form (J12), each driven from its own
+''' The main form's posting jobs (receipts, bills, process selected, with the location's
+''' single date and cutoff date) and the Delete Transactions form, each driven from its own
 ''' handler with the Meadow stand-in serving the data below and a copy of the sample company file,
 ''' read back through the stand-in's queries. Day 1 is two days ago, day 2 yesterday.
 ''' </summary>
@@ -80,7 +80,7 @@ Public Class PostingTests
                      cogs.SelectMany(Function(j) j.DebitCreditList.Select(Function(l) $"{j.RefNumber} {l.LineType} {l.AccountRef.FullName} {l.Amount:0.00} {l.ClassRef.FullName}")))
         Assert.Equal(day2, StoredEntity.ReceiptLastProcessed)
 
-        ' Day 1 again, up to the cutoff date (J2), adds nothing but counts as processed.
+        ' Day 1 again, up to the cutoff date, adds nothing but counts as processed.
         EditSettings(Sub(e) e.ReceiptLastProcessed = day1.AddDays(-1))
         SelectLocation(mainForm)
         mainForm.cbCutoffDate.Checked = True

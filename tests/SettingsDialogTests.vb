@@ -5,7 +5,7 @@ Imports Newtonsoft.Json
 Imports QBSDKHelperV2.QBSDKHelper
 
 ''' <summary>
-''' Issue 7: the settings dialog (AppSettingsTree) driven through its own controls, opened as Main's
+''' The settings dialog (AppSettingsTree) driven through its own controls, opened as Main's
 ''' CallAppettingsTreeForm opens it, with a copy of the sample company file open in QuickBooks (the
 ''' stand-in) and the Meadow stand-in serving an order of yesterday.
 ''' </summary>

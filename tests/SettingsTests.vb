@@ -2,7 +2,7 @@ Imports System.IO
 Imports AppClassHelper
 
 ''' <summary>
-''' The main form's location list (J2) and the start's setup prompt.
+''' The main form's location list and the start's setup prompt.
 ''' </summary>
 Public Class SettingsTests
 

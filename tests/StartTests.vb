@@ -1,7 +1,7 @@
 Imports System.IO
 
 ''' <summary>
-''' The start (J1), log retention (J14) and Help > About (J13).
+''' The start, log retention and Help > About.
 ''' </summary>
 Public Class StartTests
 
