@@ -202,15 +202,7 @@ Partial Public Class AppSettingsTree
 
                     End If
 
-                    Dim cbo As String
                     initializing = True
-                    If Not cmbEntityQBFile.SelectedItem Is Nothing Then
-
-                    End If
-
-                    If currentEntity.QBFullFileName > "" Then
-                        cbo = cmbEntityQBFile.SelectedValue
-                    End If
                     ' The combo keeps its own position in the list, apart from the QB Files list
                     ' box bound to the same list.
                     cmbEntityQBFile.BindingContext = New BindingContext

@@ -265,7 +265,6 @@ Partial Public Class AppSettingsTree
         'If a company QBFC file is not currently open, prompt the user to open one and return info or Nothing if cancel is chosen
         connInfo.UseCurrentOpenQBFile = True
         qbconn = New QBConnection
-        Dim qbConnOpenSuccess As Boolean = False
 
         'attempt to open QB connection and get open QB file info
         Try
@@ -277,7 +276,6 @@ Partial Public Class AppSettingsTree
             If qbconn.isValidQBConnection(connInfo) Then
                 Dim qbCompanyQuery As New CompanyQuery
                 qbComp = qbCompanyQuery.GetCompany(qbconn, qbResponse)
-                qbConnOpenSuccess = True
             End If
             ' Exit Sub here still runs the Finally block, so the connection is closed on this path
             ' too.
@@ -425,8 +423,6 @@ Partial Public Class AppSettingsTree
 
         If initializing = True Then Exit Sub
 
-        Dim QBFileName As String = ""
-        QBFileName = ""
         btnQBDesktop.Text = "New"
         btnDelete.Enabled = True
         btnSaveQBFiles.Enabled = True

@@ -69,7 +69,6 @@ Public Class DeleteTransactions
             Dim selectedEntity As MeadowEntity = cmbSelectLocation.SelectedItem
             Dim qbFileInfoList = appSettings.QBFileInfoList.Where(Function(x) x.QBPathOrRealm = selectedEntity.QBFullFileName)
             If qbFileInfoList.Count = 1 Then
-                Dim fileInfo = qbFileInfoList.Single()
                 lblStatus.Text = ""
             Else
                 lblStatus.Text = ""
@@ -105,7 +104,6 @@ Public Class DeleteTransactions
                         ' thread.
                         lblQBFileStatus.Refresh()
 
-                        Dim openDoNotCloseWindowsFlag As Boolean = True
                         ' The connection to a previously selected location's file is closed first.
                         If qbconn IsNot Nothing Then qbconn.Close()
                         qbconn = New QBConnection

@@ -23,7 +23,6 @@ Partial Public Class Main
         Dim newQBBillExpenseLine As BillExpenseLine = Nothing
         Dim newBillExpenseLineList As New List(Of BillExpenseLine)
         Dim lstUnmappedVendor As New List(Of String)
-        Dim lstInvalidVendor As New List(Of Vendor)
         Dim invalidQBVendor As New Vendor
 
         Dim xRef As MeadowXref

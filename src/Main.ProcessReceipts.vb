@@ -28,7 +28,6 @@ Partial Public Class Main
         Dim decTotalPayCreditDiff As Decimal? = 0.0
         Dim decPayOffsetDiff As Decimal = 0.0
         Dim decRoundUp As Decimal = 0.0
-        Dim decReturn As Decimal = 0.0
         Dim decCOGS As Decimal = 0.0
 
         ' The entity is read once from the combo box and used for the whole date range.
@@ -57,7 +56,6 @@ Partial Public Class Main
                 lblQBFileStatus.Text = "Connecting to " & System.IO.Path.GetFileName(entity.QBFullFileName)
                 lblQBFileStatus.Refresh()
 
-                Dim isOpened As Boolean = True
                 qbconn = New QBSDKHelperV2.QBSDKHelper.QBConnection
                 connInfo.UseCurrentOpenQBFile = useCurrentOpenQBFile
                 connInfo.QbFileAndPath = entity.QBFullFileName
@@ -89,7 +87,6 @@ Partial Public Class Main
                         decPayTotal = 0.0
                         decTotalPayCreditDiff = 0.0
                         decCOGS = 0.0
-                        decReturn = 0.0
                         CommonMethod.LogEntry(logFile, "Processing " & entity.EntityName & " Sales Receipt for " & nextReceiptProcessDate.ToShortDateString(), False)
                         lblStatus.Text = "Processing " & entity.EntityName & " Sales Receipt for " & nextReceiptProcessDate.ToShortDateString()
                         lblStatus.Refresh()
@@ -185,8 +182,6 @@ Partial Public Class Main
                                 End If
 
                                 Dim iLineIdx As Integer = 0
-                                Dim decDetSales As Decimal = 0.0
-                                Dim decDetRoundUp As Decimal = 0.0
                                 Dim decDetLineDisc As Decimal = 0.0
                                 Dim decDetReturn As Decimal = 0.0
 

@@ -89,8 +89,6 @@ Partial Public Class Main
             lblQBFileStatus.Text = "Connecting to " + Path.GetFileName(entity.QBFullFileName)
             lblQBFileStatus.Refresh()
 
-            Dim QBOpenAppTemp As Boolean = True
-
             ' A new connection is opened for each run and closed in the Finally block at the end,
             ' so nothing stays open between runs.
             qbconn = New QBSDKHelper.QBConnection  ' Instantiate a new QBSDKHelper object
@@ -851,7 +849,6 @@ Partial Public Class Main
         Try
             frmDeleteTrans.ShowDialog()
         Catch ex As Exception
-            Dim stop1 = 1
         End Try
 
 

@@ -119,7 +119,6 @@ Partial Public Class Main
                 My.Settings.Save()
             End If
 
-            Dim argCounter As Integer = 0
             '  grab arguements from Command Line
             For Each argStr In My.Application.CommandLineArgs
                 Select Case argStr.ToUpper

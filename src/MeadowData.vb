@@ -105,7 +105,6 @@ Public Class MeadowData
                     orderDiscountTotal += discount.amountUsed
                 Next
 
-                Dim lineDiscountTotal As Integer = 0
                 For Each returnLineitem In returnsSummary.lineItems
                     Dim usedLineDiscount As Integer = 0
 
@@ -660,11 +659,6 @@ Public Class MeadowData
 
 
             Next
-
-            Dim summaryTotal As Decimal = 0
-            For Each salesItem In SalesSummaryList
-                summaryTotal += salesItem.TxnLineDiscount
-            Next
         Catch ex As Exception
             Throw New Exception("Exception error while processing Sales." & vbLf & vbLf & "Message: " & ex.Message & vbLf & vbLf & "Stack Trace: " & ex.StackTrace)
         Finally
@@ -675,8 +669,6 @@ Public Class MeadowData
 
     Public Sub PurchaseOrderData(entity As MeadowEntity, nextProcessDate As Date, lastProcessDate As Date)
         Dim detailItem As PODetail
-        Dim detailList As New List(Of PODetail)
-        Dim faPO As New List(Of PO)
         PODetailList = New List(Of PODetail)
         detailItem = New PODetail
         POList = New List(Of PO)

@@ -271,7 +271,6 @@ Public Class ProductItemMap
 
     Private Function ValidateGrid() As Boolean
         ValidateGrid = True
-        Dim showMsg As Boolean = True
         ' Stops at the first row that fails. A row missing a selection can still also show the
         ' duplicate message, because the duplicate scan runs before the loop exits.
         For lupe As Integer = 0 To dgvProductMap.Rows.Count - 1
