@@ -484,7 +484,7 @@ Partial Public Class AppSettingsTree
         End If
     End Sub
 
-    Private Sub cmbSalesTaxOffestItem_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmbTotalSalesOffestItem.SelectedIndexChanged
+    Private Sub cmbTotalSalesOffestItem_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmbTotalSalesOffestItem.SelectedIndexChanged
         If Not initializing Then
             currentEntity.QBTotalSalesOffsetItemID = cmbTotalSalesOffestItem.SelectedValue
         End If
@@ -644,7 +644,7 @@ Partial Public Class AppSettingsTree
         End If
     End Sub
 
-    Private Sub cmbBillShipHandleItem_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmbBillShipHandleAccount.SelectedIndexChanged
+    Private Sub cmbBillShipHandleAccount_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmbBillShipHandleAccount.SelectedIndexChanged
         If Not initializing Then
             currentEntity.QBBillShipHandleAccountID = cmbBillShipHandleAccount.SelectedValue
         End If

@@ -48,11 +48,11 @@ Partial Public Class AppSettingsTree
         Next
       End If
       initializing = False
-      SetControlsSizeAndLocaton()
+      SetControlsSizeAndLocation()
 
       ' A stored retention of zero is shown as 30.
       If appSettings.LogFileRetention = 0 Then
-        txtLogRetention.Text = 30.ToString
+        txtLogRetention.Text = AppMethodHelper.LogFileRetention.ToString
       Else
         txtLogRetention.Text = appSettings.LogFileRetention.ToString
       End If
@@ -108,7 +108,7 @@ Partial Public Class AppSettingsTree
     Application.DoEvents()
   End Sub
 
-  Private Sub SetControlsSizeAndLocaton()
+  Private Sub SetControlsSizeAndLocation()
     tvSettings.ExpandAll()
   End Sub
 
@@ -142,13 +142,13 @@ Partial Public Class AppSettingsTree
     initializing = True
     dgvVendorXref.Rows.Clear()
     If meadowVendorList IsNot Nothing AndAlso meadowVendorList.Count > 0 Then
-      For Each mWin As MeadowXref In meadowVendorList
+      For Each meadowVendor As MeadowXref In meadowVendorList
         Dim newRowIdx As Integer = dgvVendorXref.Rows.Add()
-        dgvVendorXref.Rows(newRowIdx).Cells(meadowVendorIdx).Value = mWin.MeadowValue
-        If String.IsNullOrEmpty(mWin.QBListID) Then
+        dgvVendorXref.Rows(newRowIdx).Cells(meadowVendorIdx).Value = meadowVendor.MeadowValue
+        If String.IsNullOrEmpty(meadowVendor.QBListID) Then
           dgvVendorXref.Rows(newRowIdx).Cells(qbVendorIdx).Value = blankVendor.ListID
         Else
-          Dim qVendor = qbVendorList.Where(Function(v) v.ListID = mWin.QBListID)
+          Dim qVendor = qbVendorList.Where(Function(v) v.ListID = meadowVendor.QBListID)
           ' A ListID is used only when exactly one vendor matches it. No match or a duplicate
           ' falls back to "<None>".
           If qVendor.Count = 1 Then

@@ -37,13 +37,7 @@ Partial Public Class AppSettingsTree
             End Try
 
         Catch ex As Exception
-            'Define the variables to pass to the MessageBox.Show method.
-            Dim message As String = "Error browsing for Shared Folder:" & vbLf & vbLf & ex.Message
-            Dim caption As String = "Browse Directory Error"
-            Dim buttons As MessageBoxButtons = MessageBoxButtons.OK
-            Dim result As DialogResult
-            ' Displays the MessageBox.
-            result = MessageBox.Show(message, caption, buttons)
+            MessageBox.Show("Error browsing for Shared Folder:" & vbLf & vbLf & ex.Message, "Browse Directory Error", MessageBoxButtons.OK)
         End Try
     End Sub
 

@@ -519,7 +519,7 @@ Partial Public Class Main
         End If
     End Sub
 
-    Private Sub cmbSelectQBFile_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSelectLocation.SelectedIndexChanged
+    Private Sub cmbSelectLocation_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSelectLocation.SelectedIndexChanged
 
         ' The flag is raised while the location list is rebuilt, so programmatic index changes do
         ' not run this handler.
@@ -817,7 +817,7 @@ Partial Public Class Main
 
     End Sub
 
-    Private Sub CallAppettingsTreeForm(ByVal compName As String)
+    Private Sub CallAppSettingsTreeForm(ByVal compName As String)
         ' --- Create an instance of the form
         Dim frmAppSettings As New AppSettingsTree
 

@@ -237,7 +237,7 @@ Partial Public Class Main
             End If
 
             ' ************* Update Application ******************
-            Dim update As New ApplicationUpdater.ApplicationUpdater("56", isTestWebAPI, "https://productservice.example")
+            Dim update As New ApplicationUpdater.ApplicationUpdater(PRODID, isTestWebAPI, "https://productservice.example")
             ' Runs only after a successful login. The "installing" argument and the test flags
             ' from the command line are passed through.
             update.InstallUpdate(installing, appFolder, My.Settings.CommonDataFolder, logFile, isTestMode, isTestWebAPI)
@@ -320,7 +320,7 @@ Partial Public Class Main
 
     Private Sub menuFileSettingsTree_Click(sender As Object, e As EventArgs) Handles menuFileSettingsTree.Click
         ' Passes the current SelectedLocation, which may still be the empty string set in Load.
-        CallAppettingsTreeForm(SelectedLocation)
+        CallAppSettingsTreeForm(SelectedLocation)
     End Sub
 
     Private Sub menuFileDeleteTransactions_Click(sender As Object, e As EventArgs) Handles menuFileDeleteTransactions.Click

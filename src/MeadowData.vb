@@ -212,10 +212,10 @@ Public Class MeadowData
                         SalesSummary.TxnLineCOGS = -itemCost * returnLineitem.quantity / meadowOrderLineItem.quantity
                     ElseIf Not String.IsNullOrEmpty(meadowOrderLineItem.productMovingAverageCostPerUnit) Then
                         Decimal.TryParse(meadowOrderLineItem.productMovingAverageCostPerUnit, itemCost)
-                        SalesSummary.TxnLineCOGS = CDec(-returnLineitem.quantity) * itemCost
+                        SalesSummary.TxnLineCOGS = -returnLineitem.quantity * itemCost
                     ElseIf Not String.IsNullOrEmpty(meadowOrderLineItem.optionMovingAverageCostPerUnit) Then
                         Decimal.TryParse(meadowOrderLineItem.optionMovingAverageCostPerUnit, itemCost)
-                        SalesSummary.TxnLineCOGS = CDec(-returnLineitem.quantity) * itemCost
+                        SalesSummary.TxnLineCOGS = -returnLineitem.quantity * itemCost
                     End If
 
                     ' A row is added only when no match exists, so the count is always 0 or 1. The
@@ -334,9 +334,9 @@ Public Class MeadowData
                             For Each taxListItem In PaymentSummary.TaxList
                                 ' Taxes from the same mapping merge into one entry per day,
                                 ' compared ignoring case.
-                                Dim selectedPaymentSumaryXrefItem = From itm In listItem1.Single.TaxList Where itm.MeadowValue.ToUpper = taxListItem.MeadowValue.ToUpper
-                                If selectedPaymentSumaryXrefItem.Count = 1 Then
-                                    selectedPaymentSumaryXrefItem.Single.Amount += taxListItem.Amount
+                                Dim selectedPaymentSummaryXrefItem = From itm In listItem1.Single.TaxList Where itm.MeadowValue.ToUpper = taxListItem.MeadowValue.ToUpper
+                                If selectedPaymentSummaryXrefItem.Count = 1 Then
+                                    selectedPaymentSummaryXrefItem.Single.Amount += taxListItem.Amount
                                 Else
                                     listItem1.Single.TaxList.Add(taxListItem)
                                 End If
@@ -355,9 +355,9 @@ Public Class MeadowData
                             ' This name match is case-sensitive, while the mapping lookup above is
                             ' not. "Cash" and "CASH" therefore become separate rows mapped to the
                             ' same accounts.
-                            Dim selectedPaymentSumaryXrefItem = From itm In selectedPaymentSummaryItem.PaymentList Where itm.MeadowValue = selectedItem.MeadowValue
-                            If selectedPaymentSumaryXrefItem.Count = 1 Then
-                                selectedPaymentSumaryXrefItem.Single.Amount += selectedItem.Amount
+                            Dim selectedPaymentSummaryXrefItem = From itm In selectedPaymentSummaryItem.PaymentList Where itm.MeadowValue = selectedItem.MeadowValue
+                            If selectedPaymentSummaryXrefItem.Count = 1 Then
+                                selectedPaymentSummaryXrefItem.Single.Amount += selectedItem.Amount
                             Else
                                 selectedPaymentSummaryItem.PaymentList.Add(selectedItem)
                             End If
@@ -441,7 +441,7 @@ Public Class MeadowData
                 For Each lineItem In ordersSummary.lineItems
                     Dim lineitemDiscountTotal As Integer = 0
                     SalesSummary = New SalesDetail
-                    SalesSummary.OrderId = CLng(ordersSummary.id)
+                    SalesSummary.OrderId = ordersSummary.id
                     ' Every order returned by GetOrders must have fulfilledAt. Reading .Value on a
                     ' missing one throws, and the whole call fails through the outer Catch.
                     SalesSummary.TxnDate = ordersSummary.fulfilledAt.Value.ToLocalTime.AddHours(AppMethodHelper.adjustLocalTime).Date
@@ -589,9 +589,9 @@ Public Class MeadowData
                     selectedItem.OrderCOGS += PaymentSummary.OrderCOGS
 
                     For Each taxListItem In PaymentSummary.TaxList
-                        Dim selectedPaymentSumaryXrefItem = From itm In listItem1.Single.TaxList Where itm.MeadowValue.ToUpper = taxListItem.MeadowValue.ToUpper
-                        If selectedPaymentSumaryXrefItem.Count = 1 Then
-                            selectedPaymentSumaryXrefItem.Single.Amount += taxListItem.Amount
+                        Dim selectedPaymentSummaryXrefItem = From itm In listItem1.Single.TaxList Where itm.MeadowValue.ToUpper = taxListItem.MeadowValue.ToUpper
+                        If selectedPaymentSummaryXrefItem.Count = 1 Then
+                            selectedPaymentSummaryXrefItem.Single.Amount += taxListItem.Amount
                         Else
                             listItem1.Single.TaxList.Add(taxListItem)
                         End If
@@ -625,10 +625,10 @@ Public Class MeadowData
                             Dim selectedPaymentSummaryItem = listItem.Single
                             ' The name match is case-sensitive. Amounts and fees for the same
                             ' payment name accumulate per day.
-                            Dim selectedPaymentSumaryXrefItem = From itm In selectedPaymentSummaryItem.PaymentList Where itm.MeadowValue = selectedItem.MeadowValue
-                            If selectedPaymentSumaryXrefItem.Count = 1 Then
-                                selectedPaymentSumaryXrefItem.Single.Amount += selectedItem.Amount
-                                selectedPaymentSumaryXrefItem.Single.FeeAmount += selectedItem.FeeAmount
+                            Dim selectedPaymentSummaryXrefItem = From itm In selectedPaymentSummaryItem.PaymentList Where itm.MeadowValue = selectedItem.MeadowValue
+                            If selectedPaymentSummaryXrefItem.Count = 1 Then
+                                selectedPaymentSummaryXrefItem.Single.Amount += selectedItem.Amount
+                                selectedPaymentSummaryXrefItem.Single.FeeAmount += selectedItem.FeeAmount
 
                             Else
                                 selectedPaymentSummaryItem.PaymentList.Add(selectedItem)
@@ -717,7 +717,7 @@ Public Class MeadowData
                     ' The cost per unit is rounded to whole cents before the division. Example:
                     ' 1234.6 becomes 1235, which gives 12.35.
                     detailItem.UnitPrice = CInt(lineItem.costPerUnit) / 100
-                    detailItem.UnitExciseTax = CDec(lineItem.caExcisePerUnit)
+                    detailItem.UnitExciseTax = lineItem.caExcisePerUnit
 
                     ' Lines of the same product type within one purchase order merge. UnitPrice,
                     ' UnitExciseTax and TxnDate come from the first such line.

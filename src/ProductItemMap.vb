@@ -292,10 +292,10 @@ Public Class ProductItemMap
                         dgvProductMap.BeginEdit(True)
                     End If
                 End If
-                Dim innderlupe As Integer = 0
+                Dim innerlupe As Integer = 0
                 For Each gridRow As DataGridViewRow In dgvProductMap.Rows
                     ' Skips comparing the row with itself by position.
-                    If Not gridRow.IsNewRow And Not lupe = innderlupe Then
+                    If Not gridRow.IsNewRow And Not lupe = innerlupe Then
                         ' Names match after trimming and ignoring case, so "Bread " and "bread"
                         ' count as duplicates.
                         If gridRow.Cells(meadowProductIdx).FormattedValue.ToString.Trim.ToUpper = meadowValue Then
@@ -306,7 +306,7 @@ Public Class ProductItemMap
                             Exit For
                         End If
                     End If
-                    innderlupe += 1
+                    innerlupe += 1
                 Next
             End If
             If Not ValidateGrid Then

@@ -6,7 +6,7 @@ Imports QBSDKHelperV2.QBSDKHelper
 
 ''' <summary>
 ''' The settings dialog (AppSettingsTree) driven through its own controls, opened as Main's
-''' CallAppettingsTreeForm opens it, with a copy of the sample company file open in QuickBooks (the
+''' CallAppSettingsTreeForm opens it, with a copy of the sample company file open in QuickBooks (the
 ''' stand-in) and the Meadow stand-in serving an order of yesterday.
 ''' </summary>
 Public Class SettingsDialogTests
