@@ -67,9 +67,6 @@ Partial Public Class AppSettingsTree
     Friend WithEvents lblInvAdjustCOGSAccount As Label
     Friend WithEvents cmbInvAssetAccount As ComboBox
     Friend WithEvents lblInvAssetAccount As Label
-    ''' <summary>
-    ''' Handles clauses can bind to this tooltip because it is declared WithEvents.
-    ''' </summary>
     Friend WithEvents ToolTip1 As ToolTip
     Friend WithEvents cmbBillShipHandleAccount As ComboBox
     Friend WithEvents lblShipHandleAccount As Label
@@ -92,37 +89,18 @@ Partial Public Class AppSettingsTree
     Friend WithEvents lblBillUseVendorMap As Label
     Friend WithEvents cbBillUseVendorMap As CheckBox
 
-    ''' <summary>
-    ''' Dim at class level declares Private fields, visible only inside this form.
-    ''' </summary>
     Dim compName As String
     Dim dbErrMessage As String
     Dim origAppFolder As String
-    ''' <summary>
-    ''' None of these lists is created at declaration, so each stays Nothing until assigned and must
-    ''' not be enumerated or indexed before then.
-    ''' </summary>
     Dim qbFileInfoList As List(Of AppClassHelper.QBFileInfo)
     Dim currentQBFileInfo As AppClassHelper.QBFileInfo
     Dim initialQBFileInfo As AppClassHelper.QBFileInfo
-    ''' <summary>
-    ''' Integer fields start at 0, which is also the index of the first ListBox row, so a 0 here
-    ''' does not by itself mean no row was recorded.
-    ''' </summary>
     Dim lbQBFileInfoLastIndex As Integer
     Dim entitySettingsList As List(Of AppClassHelper.MeadowEntity)
-    ''' <summary>
-    ''' Declared Friend rather than Dim, so any type in this assembly can read or replace the
-    ''' entity, not just this form.
-    ''' </summary>
     Friend currentEntity As AppClassHelper.MeadowEntity
     Dim initialEntity As AppClassHelper.MeadowEntity
     Dim qbCustomerList As List(Of Customer)
     Dim qbClassList As List(Of [Class])
-    ''' <summary>
-    ''' These Friend lists are visible across the assembly, while the Dim lists around them are
-    ''' Private to this form.
-    ''' </summary>
     Friend qbItemOtherChargeList As List(Of ItemOtherCharge)
     Dim qbAllAccountList As List(Of Account)
     Friend qbSalesTaxItemList As List(Of ItemOtherCharge)
@@ -161,21 +139,9 @@ Partial Public Class AppSettingsTree
     Dim meadowInvAdjustXRefList As List(Of MeadowXref)
     Dim lbEntityLastIndex As Integer
     Dim defaultSharedFolderPath As String
-    ''' <summary>
-    ''' These flags start False, so any code that checks them sees False until something sets them
-    ''' True.
-    ''' </summary>
     Dim dataChanged As Boolean
     Dim initializing As Boolean
     Dim changemode As Boolean
-    ''' <summary>
-    ''' Until assigned, this holds DateTime.MinValue, which is earlier than
-    ''' DateTimePicker.MinimumDateTime, so putting it unassigned into a picker's Value throws
-    ''' ArgumentOutOfRangeException.
-    ''' </summary>
     Dim defaultProcessDate As DateTime
-    ''' <summary>
-    ''' Unlike ToolTip1, this is Private and not WithEvents, so no Handles clause can bind to it.
-    ''' </summary>
     Private ToolTip2 As ToolTip
 End Class
